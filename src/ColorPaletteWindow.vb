@@ -1296,6 +1296,21 @@ Public Class ColorPaletteWindow
         updateSubUpDown()
     End Sub
 
+    ''' <summary>
+    ''' Inverse of updatePalleteCursor for a full-brightness colour: red at the top, hues clockwise,
+    ''' white at the centre, and the distance from the centre is saturation x radius.
+    ''' </summary>
+    Private Sub updatePaletteCursorFromColor(ByVal col As Color)
+        Dim maxC As Integer = Math.Max(col.R, Math.Max(col.G, col.B))
+        Dim minC As Integer = Math.Min(col.R, Math.Min(col.G, col.B))
+        Dim saturation As Double = If(maxC = 0, 0, (maxC - minC) / maxC)
+        Dim hue As Double = col.GetHue() * Math.PI / 180
+        cursorPoint.X = CInt(PALETTE_HALF_WIDTH + Math.Sin(hue) * saturation * PALETTE_HALF_WIDTH)
+        cursorPoint.Y = CInt(PALETTE_HALF_HEIGHT - Math.Cos(hue) * saturation * PALETTE_HALF_HEIGHT)
+        updatePalette()
+        colorBox.Refresh()
+    End Sub
+
     '全てのuiを色から更新する
     Private Sub setAllDataFromColor(ByVal col As Color)
         ' The tables must be rebuilt before setSubBarPoint, because it searches them.

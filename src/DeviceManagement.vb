@@ -307,7 +307,7 @@ Friend NotInheritable Class DeviceManagement
 
                     ' Skip over cbsize (4 bytes) to get the address of the devicePathName.
 
-                    Dim pdevicePathName As New IntPtr(deviceInterfaceDetailData.ToInt32 + 4)
+                    Dim pdevicePathName As New IntPtr(deviceInterfaceDetailData.ToInt64 + 4)
 
                     ' Get the String containing the devicePathName.
 
@@ -428,7 +428,7 @@ Friend NotInheritable Class DeviceManagement
 
             ' A zero handle means registration failed and gives False. That zero handle is still
             ' passed back through the ByRef argument.
-            If (deviceNotificationHandle.ToInt32 = IntPtr.Zero.ToInt32) Then
+            If (deviceNotificationHandle.ToInt64 = IntPtr.Zero.ToInt64) Then
                 RegisterForDeviceNotifications = False
             Else
                 RegisterForDeviceNotifications = True

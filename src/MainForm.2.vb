@@ -28,7 +28,7 @@ Partial Public Class MainForm
         paletteWindow = New ColorPaletteWindow(Me)
         ' Image.FromFile throws if palette.png is absent next to the executable, which stops the
         ' load here.
-        paletteWindow.setImage(Image.FromFile(Common.getAppExePath() & "\palette.png"))
+        paletteWindow.setImage(Image.FromFile(IO.Path.Combine(Common.getAppExePath(), "palette.png")))
 
         'FormのオブジェクトをmainFormに格納
         frmMy = Me
@@ -92,7 +92,7 @@ Partial Public Class MainForm
         scrollTimer.Enabled = True
 
         'カラーパレットアイコンをロード
-        palette_icon = Image.FromFile(Common.getAppExePath() & "\palette.png")
+        palette_icon = Image.FromFile(IO.Path.Combine(Common.getAppExePath(), "palette.png"))
 
         'コンテクストメニューをグラフ画面のコンテクストメニューstripにセット
         graphAreaPanel.ContextMenuStrip = graphAreaPanelContextMenuStrip
@@ -480,6 +480,13 @@ Partial Public Class MainForm
 #End Region
 
 #Region "Public Metods"
+
+    Private Sub updateAreaRectangle()
+        ' InitializeComponent raises SizeChanged before the panel exists.
+        If graphAreaPanel Is Nothing Then Return
+        beforGraphAreaRect = graphAreaRect
+        graphAreaRect = graphAreaPanel.Bounds
+    End Sub
 
 
     Private Function getAppExePath() As String

@@ -385,6 +385,17 @@ Partial Public Class MainForm
         End Try
     End Sub
     '------------------------------------------------
+    'バルク転送で受信を開始し、完了時にGetReceivedBulkDataを呼ぶ
+    '------------------------------------------------
+    Private Sub ReadDataViaBulkTransfer(ByVal bytesToRead As UInt32)
+        Dim numBytesRead As UInt32
+        Dim success As Boolean
+        Dim reader As New ReadFromDeviceDelegate(AddressOf myWinUsbDevice.ReadViaBulkTransfer)
+        fCommunicateRecived = False
+        reader.BeginInvoke(myWinUsbDevice.bulkInPipe, bytesToRead, gbytRead_Buff, numBytesRead, success, New AsyncCallback(AddressOf GetReceivedBulkData), reader)
+    End Sub
+
+    '------------------------------------------------
     '各種データ更新処理
     '設定に応じて処理を分ける
     '------------------------------------------------

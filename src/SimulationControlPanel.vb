@@ -107,13 +107,13 @@ Public Class SimulationControlPanel
         If (Me.playButtonState = 0) Then
 
             '現在停止状態のため再生状態へ移行
-            Me.playButton.Image = Image.FromFile(Common.getAppExePath & "\stop.jpg")
+            Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
             Me.playButtonState = 1
 
         Else
 
             '再生中のため停止状態へ移行
-            Me.playButton.Image = Image.FromFile(Common.getAppExePath & "\play.jpg")
+            Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "play.jpg"))
             Me.playButtonState = 0
 
         End If
@@ -129,12 +129,12 @@ Public Class SimulationControlPanel
 
         If (state = 0) Then
 
-            Me.playButton.Image = Image.FromFile(Common.getAppExePath & "\play.jpg")
+            Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "play.jpg"))
             Me.playButtonState = 0
 
         Else
 
-            Me.playButton.Image = Image.FromFile(Common.getAppExePath & "\stop.jpg")
+            Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
             Me.playButtonState = 1
 
         End If
@@ -151,13 +151,13 @@ Public Class SimulationControlPanel
         If (Me.fastPlayButtonState = 0) Then
 
             '現在停止状態のため再生状態へ移行
-            Me.fastPlayButton.Image = Image.FromFile(Common.getAppExePath & "\stop.jpg")
+            Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
             Me.fastPlayButtonState = 1
 
         Else
 
             '再生中のため停止状態へ移行
-            Me.fastPlayButton.Image = Image.FromFile(Common.getAppExePath & "\fastplay.jpg")
+            Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "fastplay.jpg"))
             Me.fastPlayButtonState = 0
 
         End If
@@ -171,12 +171,12 @@ Public Class SimulationControlPanel
 
         If (state = 0) Then
 
-            Me.fastPlayButton.Image = Image.FromFile(Common.getAppExePath & "\fastplay.jpg")
+            Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "fastplay.jpg"))
             Me.fastPlayButtonState = 0
 
         Else
 
-            Me.fastPlayButton.Image = Image.FromFile(Common.getAppExePath & "\stop.jpg")
+            Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
             Me.fastPlayButtonState = 1
 
         End If
