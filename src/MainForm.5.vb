@@ -477,29 +477,14 @@ Partial Public Class MainForm
 
                 ' Removal runs from the highest index so earlier removals do not shift indexes
                 ' still to be removed. This expects rangeObjectList in ascending order.
+                ' removeColorObject drops any loop that holds a deleted index and shifts the rest.
                 For I = rangeObjectList.Count - 1 To 0 Step -1
-                    colorObjectList.RemoveAt(CType(rangeObjectList(I), Integer))
-                Next
-
-                Dim j As Integer
-                For I = 0 To rangeObjectList.Count - 1
-                    For j = colorLoopList.Count - 1 To 0 Step -1
-                        ' Any loop that contains a deleted index is dropped whole.
-                        If colorLoopList(j).IndexOf(CType(rangeObjectList(I), Integer)) > -1 Then
-                            colorLoopList.RemoveAt(j)
-                        End If
-                    Next
+                    removeColorObject(CType(rangeObjectList(I), Integer), False)
                 Next
 
             Else
                 If selectObjectId > -1 Then
-                    colorObjectList.RemoveAt(selectObjectId)
-
-                    For I = colorLoopList.Count - 1 To 0 Step -1
-                        If colorLoopList(I).IndexOf(selectObjectId) > -1 Then
-                            colorLoopList.RemoveAt(I)
-                        End If
-                    Next
+                    removeColorObject(selectObjectId, False)
                 End If
             End If
         End If

@@ -82,9 +82,11 @@ Public Class SimpleColorEffectPropertyControl
             ' This row holds no text; CellPainting fills it with the colour, and a double-click
             ' opens the palette.
             .Rows(Cells.BASE_COLOR).Cells(1).ReadOnly = True
-            .Rows(Cells.BASE_COLOR_R).Cells(1).Value = obj.BaseColor.R
-            .Rows(Cells.BASE_COLOR_G).Cells(1).Value = obj.BaseColor.G
-            .Rows(Cells.BASE_COLOR_B).Cells(1).Value = obj.BaseColor.B
+            ' Given as text: Mono's grid takes a cell's type from its value, and a Byte cell would
+            ' refuse 300 before the range check below could answer it.
+            .Rows(Cells.BASE_COLOR_R).Cells(1).Value = obj.BaseColor.R.ToString()
+            .Rows(Cells.BASE_COLOR_G).Cells(1).Value = obj.BaseColor.G.ToString()
+            .Rows(Cells.BASE_COLOR_B).Cells(1).Value = obj.BaseColor.B.ToString()
 
         End With
 
@@ -94,20 +96,19 @@ Public Class SimpleColorEffectPropertyControl
     '　選択されたグリッドの場所を指定する
     '********************************************
     Private Sub DataGridView_CellEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView.CellEnter
-        ' The last selected cell decides the row used by CellEndEdit and the key filter.
-        For Each c As DataGridViewCell In DataGridView.SelectedCells
-            selectRow = c.RowIndex
-            selectColumn = c.ColumnIndex
+        ' The entered cell decides the row used by CellEndEdit and the key filter. SelectedCells
+        ' is not read: under Mono it still holds the previous cell while CellEnter runs.
+        selectRow = e.RowIndex
+        selectColumn = e.ColumnIndex
 
-            ' 入力モードの設定
-            Select Case selectRow
-                ' Colour channels accept digits only, while time rows also accept ':' and '.'.
-                Case Cells.BASE_COLOR_R, Cells.BASE_COLOR_G, Cells.BASE_COLOR_B
-                    inputMode = 1	' 数字のみの入力モード
-                Case Else
-                    inputMode = 0	' 全てのキーが入力できる入力モード
-            End Select
-        Next
+        ' 入力モードの設定
+        Select Case selectRow
+            ' Colour channels accept digits only, while time rows also accept ':' and '.'.
+            Case Cells.BASE_COLOR_R, Cells.BASE_COLOR_G, Cells.BASE_COLOR_B
+                inputMode = 1	' 数字のみの入力モード
+            Case Else
+                inputMode = 0	' 全てのキーが入力できる入力モード
+        End Select
     End Sub
 
 
@@ -237,8 +238,8 @@ Public Class SimpleColorEffectPropertyControl
 				'入力チェック
                 strCheck = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String)
 
-				' A cleared cell gives Nothing and is treated as invalid input.
-				If strCheck Is Nothing Then
+				' A cleared cell gives Nothing (or "" under Mono) and is treated as invalid input.
+				If String.IsNullOrEmpty(strCheck) Then
 					errFlg = True
 				Else
 					' 入力タイプに応じた処理判断
@@ -333,10 +334,10 @@ Public Class SimpleColorEffectPropertyControl
 					End If
 				End If
 
-				' The restored value is shown in "H:m:s:x" form, the same as the other time rows.
+				' A restored time is shown in "H:m:s:x" form, the same as the other time rows.
 				If errFlg Then
 					' 数値フォーマットが間違っていれは前回の入力値を設定する
-                    DataGridView.Rows(selectRow).Cells(selectColumn).Value = Common.timeCodeIntegerToString(Common.timeCodeStringToInteger(PreviewValue), "H:m:s:x")
+                    DataGridView.Rows(selectRow).Cells(selectColumn).Value = If(inputMode = 1, PreviewValue, Common.timeCodeIntegerToString(Common.timeCodeStringToInteger(PreviewValue), "H:m:s:x"))
                     DataGridView.UpdateCellValue(selectColumn, selectRow)
                     Return
                 Else
@@ -391,11 +392,12 @@ Public Class SimpleColorEffectPropertyControl
                     ElseIf selectRow = Cells.BASE_COLOR_R Then
                         timeBuf = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, Integer)
                         ' Color.FromArgb accepts 0 to 255 per channel; a value out of range leaves
-                        ' the colour unchanged.
+                        ' the colour unchanged and the old value comes back.
                         If timeBuf < 0 Or timeBuf > 255 Then
                             okDialog.setParameter("", "入力された値が規定値外です。")
                             okDialog.ShowDialog()
                             errFlg = True
+                            DataGridView.Rows(selectRow).Cells(selectColumn).Value = PreviewValue
                         Else
                             Me.viewObject.BaseColor = System.Drawing.Color.FromArgb(CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, Integer), Me.viewObject.BaseColor.G, Me.viewObject.BaseColor.B)
                             ' Repaints so the BASE_COLOR swatch shows the new channel value.
@@ -407,6 +409,7 @@ Public Class SimpleColorEffectPropertyControl
                             okDialog.setParameter("", "入力された値が規定値外です。")
                             okDialog.ShowDialog()
                             errFlg = True
+                            DataGridView.Rows(selectRow).Cells(selectColumn).Value = PreviewValue
                         Else
                             Me.viewObject.BaseColor = System.Drawing.Color.FromArgb(Me.viewObject.BaseColor.R, CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, Integer), Me.viewObject.BaseColor.B)
                             DataGridView.Refresh()
@@ -417,6 +420,7 @@ Public Class SimpleColorEffectPropertyControl
                             okDialog.setParameter("", "入力された値が規定値外です。")
                             okDialog.ShowDialog()
                             errFlg = True
+                            DataGridView.Rows(selectRow).Cells(selectColumn).Value = PreviewValue
                         Else
                             Me.viewObject.BaseColor = System.Drawing.Color.FromArgb(Me.viewObject.BaseColor.R, Me.viewObject.BaseColor.G, CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, Integer))
                             DataGridView.Refresh()

@@ -53,7 +53,8 @@ Public Module Helpers
         Public ReadOnly Form As New ColorControllerLite.MainForm
         Public ReadOnly Texts As New List(Of String)
         Public Result As DialogResult = DialogResult.OK
-        Public Answer As Action(Of Form)
+        ''' <summary>Given each dialog first; when it returns True the dialog is left to it, once.</summary>
+        Public Answer As Func(Of Form, Boolean)
         Private WithEvents timer As New Timer With {.Interval = 50}
 
         Public Sub New()
@@ -66,8 +67,12 @@ Public Module Helpers
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                 If f.Modal AndAlso f.Visible Then
                     Texts.Add(String.Join(" ", AllControls(f).Select(Function(c) c.Text)))
-                    If Answer IsNot Nothing Then Answer(f)
-                    f.DialogResult = Result
+                    Dim handler = Answer
+                    If handler IsNot Nothing AndAlso handler(f) Then
+                        Answer = Nothing
+                    Else
+                        f.DialogResult = Result
+                    End If
                 End If
             Next
         End Sub
@@ -80,10 +85,73 @@ Public Module Helpers
             Return GetMember(Form, name)
         End Function
 
+        Public Function Cues() As List(Of Object)
+            Return GetMember(Form, "colorObjectList")
+        End Function
+
+        Public Function Loops() As List(Of List(Of Integer))
+            Return GetMember(Form, "colorLoopList")
+        End Function
+
+        Public Sub Handle(handler As String, Optional e As EventArgs = Nothing)
+            Invoke(Form, handler, Form, If(e, EventArgs.Empty))
+        End Sub
+
+        ''' <summary>
+        ''' The point of the ring at the given angle, in degrees clockwise from the top.
+        ''' </summary>
+        Public Function RingPoint(angle As Double) As Point
+            Dim panel = Control(Of Control)("graphAreaPanel")
+            Dim r As Double = panel.Width * 0.4, a As Double = angle * Math.PI / 180
+            Return New Point(CInt(panel.Width / 2 + r * Math.Sin(a)), CInt(panel.Height / 2 - r * Math.Cos(a)))
+        End Function
+
+        ''' <summary>
+        ''' Puts the pointer over the ring at the angle and sends the panel's MouseMove, then the
+        ''' given button event (MouseDown or MouseUp) if any.
+        ''' </summary>
+        Public Sub Pointer(angle As Double, Optional button As MouseButtons = MouseButtons.None, Optional buttonEvent As String = Nothing)
+            Dim panel = Control(Of Control)("graphAreaPanel")
+            Dim p = RingPoint(angle)
+            Cursor.Position = panel.PointToScreen(p)
+            Invoke(Form, "graphAreaPanel_MouseMove", panel, New MouseEventArgs(button, 0, p.X, p.Y, 0))
+            If buttonEvent IsNot Nothing Then Invoke(Form, "graphAreaPanel_" & buttonEvent, panel, New MouseEventArgs(button, 1, p.X, p.Y, 0))
+        End Sub
+
+        ''' <summary>
+        ''' Answers the next file dialog with the path, as a user typing it and pressing Save or Open.
+        ''' </summary>
+        Public Sub AnswerFileDialog(path As String)
+            Answer = Function(f)
+                         Dim name = AllControls(f).OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                         If name Is Nothing Then Return False
+                         name.Text = path
+                         AllControls(f).OfType(Of Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                         Return True
+                     End Function
+        End Sub
+
+        Public Sub Click(angle As Double)
+            Pointer(angle, MouseButtons.Left, "MouseDown")
+            Pointer(angle, MouseButtons.Left, "MouseUp")
+        End Sub
+
+        ''' <summary>
+        ''' Drags the palette box's colour at (x, y) onto the ring at the angle.
+        ''' </summary>
+        Public Sub DropColour(angle As Double, Optional x As Integer = 90, Optional y As Integer = 30)
+            Dim box = Control(Of Control)("colorBox")
+            Dim e As New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
+            Invoke(Form, "colorBox_MouseDown", box, e)
+            Cursor.Position = Control(Of Control)("graphAreaPanel").PointToScreen(RingPoint(angle))
+            Invoke(Form, "colorBox_MouseMove", box, e)
+            Invoke(Form, "colorBox_MouseUp", box, e)
+        End Sub
+
         Public Sub Dispose() Implements IDisposable.Dispose
             Result = DialogResult.OK
             Answer = Nothing
-            Form.Close()
+            If Not Form.IsDisposed Then Form.Close()
             Form.Dispose()
             timer.Dispose()
         End Sub
