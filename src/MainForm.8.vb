@@ -367,6 +367,9 @@ Partial Public Class MainForm
         rangeObjectList.Clear()
         colorLoopList.Clear()
         colorObjectList.Clear()
+        ' A cue selected before the receive is not in the new list.
+        selectObjectId = -1
+        SimpleColorObjectPropertyControl.clearObjectProperty()
 
         updateViewObjectRectList()
         transMode = transModeStates.TRANS_TYPE_RECIVE

@@ -45,6 +45,39 @@ Public Module Helpers
     End Function
 
     ''' <summary>
+    ''' While it is open, what the process writes on stderr (where the controller stand-in reports)
+    ''' goes to a file, read by Text.
+    ''' </summary>
+    Public Class ControllerLog
+        Implements IDisposable
+        <Runtime.InteropServices.DllImport("libc")> Private Shared Function dup(fd As Integer) As Integer
+        End Function
+        <Runtime.InteropServices.DllImport("libc")> Private Shared Function dup2(fd As Integer, fd2 As Integer) As Integer
+        End Function
+        <Runtime.InteropServices.DllImport("libc")> Private Shared Function open(path As String, flags As Integer, mode As Integer) As Integer
+        End Function
+        <Runtime.InteropServices.DllImport("libc")> Private Shared Function close(fd As Integer) As Integer
+        End Function
+        Private ReadOnly path As String = IO.Path.GetTempFileName()
+        Private ReadOnly saved As Integer = dup(2)
+
+        Public Sub New()
+            Dim file = open(path, &H241, &O644)
+            dup2(file, 2)
+            close(file)
+        End Sub
+
+        Public Function Text() As String
+            Return IO.File.ReadAllText(path)
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            dup2(saved, 2)
+            close(saved)
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' The started main window. While it is open, every modal dialog that opens is noted and closed
     ''' with Result, after Answer (if set) has been given the dialog.
     ''' </summary>
@@ -65,7 +98,7 @@ Public Module Helpers
 
         Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                If f.Modal AndAlso f.Visible Then
+                If f.Modal AndAlso f.Visible AndAlso TypeOf f IsNot CommunicationWindow Then
                     Texts.Add(String.Join(" ", AllControls(f).Select(Function(c) c.Text)))
                     Dim handler = Answer
                     If handler IsNot Nothing AndAlso handler(f) Then
@@ -83,6 +116,10 @@ Public Module Helpers
 
         Public Function Control(Of T)(name As String) As T
             Return GetMember(Form, name)
+        End Function
+
+        Public Function Connected() As Boolean
+            Return WaitFor(Function() Form.statusLabel.Text = "接続")
         End Function
 
         Public Function Cues() As List(Of Object)

@@ -40,6 +40,7 @@ Public Class PaletteTests
         Using ui As New Ui
             Dim pw = ui.Form.paletteWindow
             Dim seen = Color.FromArgb(255, 10, 20, 30)
+            pw.history.Remove(seen)
             pw.addHistory(seen)
             Dim x = 2 + 15 * (pw.history.Count - 1) + 5
             Invoke(pw, "historyPanel_MouseDown", pw, Mouse(x, 7))
