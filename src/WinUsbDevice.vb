@@ -86,8 +86,8 @@ Namespace WinUSB
         Private Shared Function WinUsb_ReadPipe(ByVal InterfaceHandle As IntPtr, ByVal PipeID As Byte, <Out()> ByVal Buffer() As Byte, ByVal BufferLength As UInteger, ByRef LengthTransferred As UInteger, ByVal Overlapped As IntPtr) As Boolean
         End Function
 
-        Private deviceHandle As IntPtr = IntPtr.Zero
-        Private winUsbHandle As IntPtr = IntPtr.Zero
+        Private deviceHandle As IntPtr
+        Private winUsbHandle As IntPtr
         Private bulkOutPipe As Byte
         Friend bulkInPipe As Byte
 
@@ -100,10 +100,8 @@ Namespace WinUSB
         End Function
 
         Friend Sub CloseDeviceHandle()
-            If winUsbHandle <> IntPtr.Zero Then WinUsb_Free(winUsbHandle)
-            If deviceHandle <> IntPtr.Zero AndAlso deviceHandle <> INVALID_HANDLE_VALUE Then CloseHandle(deviceHandle)
-            winUsbHandle = IntPtr.Zero
-            deviceHandle = IntPtr.Zero
+            WinUsb_Free(winUsbHandle)
+            CloseHandle(deviceHandle)
         End Sub
 
         ''' <summary>
@@ -143,7 +141,7 @@ Namespace WinUSB
         ''' データなしのベンダーリクエスト（ホストからデバイス）。
         ''' </summary>
         Friend Function Do_Control_VendorRequest(ByVal request As Byte, ByVal value As UShort, Optional ByVal index As UShort = 0, Optional ByVal length As UShort = 0) As Boolean
-            Return ControlTransfer(VENDOR_OUT, request, value, index, Nothing, 0)
+            Return ControlTransfer(VENDOR_OUT, request, value, index, Nothing, length)
         End Function
 
         ''' <summary>

@@ -74,6 +74,13 @@ Public Class GraphTests
             ui.Pointer(70, MouseButtons.Left)
             ui.Pointer(70, MouseButtons.Left, "MouseUp")
             Assert.All(Enumerable.Range(0, 2), Sub(i) Assert.InRange(CInt(ui.Cues(i).StartTime - starts(i)), 190, 210))
+
+            ui.Result = DialogResult.Cancel
+            ui.Handle("MainForm_KeyDown", New KeyEventArgs(Keys.Delete))
+            Assert.Equal(2, ui.Cues.Count)
+            ui.Result = DialogResult.OK
+            ui.Handle("MainForm_KeyDown", New KeyEventArgs(Keys.Delete))
+            Assert.Empty(ui.Cues)
         End Using
     End Sub
 
