@@ -18,10 +18,6 @@ Public Module Helpers
         Throw New MissingMemberException(name)
     End Function
 
-    Public Sub SetMember(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, Flags).SetValue(target, value)
-    End Sub
-
     Public Function Invoke(target As Object, name As String, ParamArray args() As Object) As Object
         Dim m = target.GetType().GetMethods(Flags).First(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length)
         Try
