@@ -2,8 +2,7 @@ Imports System.IO
 
 Public Class FileTests
     Private Shared Function TempProject(name As String) As String
-        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & name)
-        Return path
+        Return IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & name)
     End Function
 
     <Fact>

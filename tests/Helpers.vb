@@ -74,8 +74,8 @@ Public Module Helpers
     End Class
 
     ''' <summary>
-    ''' The started main window. While it is open, every modal dialog that opens is noted and closed
-    ''' with Result, after Answer (if set) has been given the dialog.
+    ''' The started main window. While it is open, every modal dialog that opens (but the
+    ''' communication window) is noted, offered to Answer if set, and otherwise closed with Result.
     ''' </summary>
     Public Class Ui
         Implements IDisposable
