@@ -301,6 +301,7 @@ Partial Public Class MainForm
         readFile(filePath, -1)
 
         If analyzeProjectData(byteBuffer.toArray) = False Then
+            filePath = "無題"
             okDialog.setParameter("エラー", "ファイルの読み込みに失敗しました。")
             okDialog.ShowDialog()
             Exit Sub

@@ -512,8 +512,14 @@ Partial Public Class MainForm
             Return
         End If
 
+        Dim selected As Object = If(selectObjectId > -1, colorObjectList(selectObjectId), Nothing)
         quickSort(0, colorObjectList.Count - 1)
         fSort = False
+        ' The selection and the property grid stay on the selected cue at its new index.
+        If selected IsNot Nothing Then
+            selectObjectId = colorObjectList.IndexOf(selected)
+            SimpleColorObjectPropertyControl.viewObjectId = selectObjectId
+        End If
     End Sub
 #End Region
 

@@ -674,6 +674,8 @@ Partial Public Class MainForm
                 readFile(filePath, -1)
 
                 If analyzeProjectData(byteBuffer.toArray) = False Then
+                    ' The project stays untitled, so Save cannot overwrite the refused file.
+                    filePath = "無題"
                     okDialog.setParameter("", "ファイルの読み込みに失敗しました。")
                     okDialog.ShowDialog()
                     Return

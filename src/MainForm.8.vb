@@ -173,7 +173,8 @@ Partial Public Class MainForm
                 simulateColorBox.Refresh()
                 refreshView()
                 ' With a B mark, playback stops or loops once the counter reaches B. Without one,
-                ' this only triggers when the counter equals the last object's EndTime exactly.
+                ' it does so once the counter reaches the last object's EndTime, which fast play
+                ' can step over.
                 If SimulationControlPanel.getBbuttonStatus() Then
                     If simulateTotalCounter >= simulate_B_point Then
                         If SimulationControlPanel.LoopCheckBox.Checked = True Then
@@ -188,7 +189,7 @@ Partial Public Class MainForm
                     End If
                 Else
                     If colorObjectList.Count > 0 Then
-                        If colorObjectList(colorObjectList.Count - 1).EndTime = simulateTotalCounter Then
+                        If simulateTotalCounter >= colorObjectList(colorObjectList.Count - 1).EndTime Then
                             If SimulationControlPanel.LoopCheckBox.Checked = True Then
                                 simulateTotalCounter = simulate_A_point
                                 setSimulateStartStatus(isSimulate)

@@ -29,7 +29,7 @@ Public Class SimpleColorEffectPropertyControl
     Private img As Image											' サムネイル表示用イメージ
     Private main As MainForm
     Private viewObject As SimpleColorObject
-    Private viewObjectId As Integer
+    Public viewObjectId As Integer
     Private selectColumn As Integer
     Private selectRow As Integer
     Private inputMode As Integer
@@ -276,7 +276,7 @@ Public Class SimpleColorEffectPropertyControl
                             ' 選択されたグリッドの場所を特定
                             If selectRow = Cells.START_TIME Then			' ビューオブジェクトのスタート位置なら
                                 ' タイムラインコマンド領域の相交判定
-                                If main.checkColorObjectTimeIntersects(Common.timeCodeStringToInteger(strTime), Me.viewObject.EndTime, Me.viewObjectId) Then
+                                If main.checkColorObjectTimeIntersects(Common.timeCodeStringToInteger(strTime), Common.timeCodeStringToInteger(strTime) + Me.viewObject.Duration, Me.viewObjectId) Then
                                     ' 入力データの不正
                                     okDialog.setParameter("", "指定された時間には既にデータが存在します。")
                                     okDialog.ShowDialog()
@@ -304,7 +304,7 @@ Public Class SimpleColorEffectPropertyControl
                                 End If
                             ElseIf selectRow = Cells.END_TIME Then     ' ビューオブジェクトのエンド位置なら
                                 ' タイムラインコマンド領域の相交判定
-                                If main.checkColorObjectTimeIntersects(Me.viewObject.StartTime, Common.timeCodeStringToInteger(strTime), Me.viewObjectId) Then
+                                If main.checkColorObjectTimeIntersects(Common.timeCodeStringToInteger(strTime) - Me.viewObject.Duration, Common.timeCodeStringToInteger(strTime), Me.viewObjectId) Then
                                     ' 入力データの不正
                                     okDialog.setParameter("", "指定された時間には既にデータが存在します。")
                                     okDialog.ShowDialog()
@@ -348,6 +348,8 @@ Public Class SimpleColorEffectPropertyControl
                         strTime = Common.analyzeStringToTimeCode(CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, String))
                         Me.viewObject.StartTime = Common.timeCodeStringToInteger(strTime)
                         Me.viewObject.EndTime = Me.viewObject.StartTime + viewObject.Duration
+                        ' The cue may have moved past a neighbour, so the list is sorted again.
+                        main.fSort = True
                         ' タイムコード設定
                         DataGridView.Rows(Cells.START_TIME).Cells(selectColumn).Value = Common.timeCodeIntegerToString(Me.viewObject.StartTime, "H:m:s:x")
                         DataGridView.Rows(Cells.END_TIME).Cells(selectColumn).Value = Common.timeCodeIntegerToString(Me.viewObject.EndTime, "H:m:s:x")
@@ -377,6 +379,7 @@ Public Class SimpleColorEffectPropertyControl
                         ' The start is derived from the new end, e.g. end 300 and duration 100
                         ' give start 200.
                         Me.viewObject.StartTime = Me.viewObject.EndTime - viewObject.Duration
+                        main.fSort = True
 
                         ' タイムコード設定
                         DataGridView.Rows(Cells.END_TIME).Cells(selectColumn).Value = Common.timeCodeIntegerToString(Me.viewObject.EndTime, "H:m:s:x")

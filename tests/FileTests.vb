@@ -75,6 +75,9 @@ Public Class FileTests
             ui.Handle("ToolStripMenuItem_File_Load_Click")
             Assert.Empty(ui.Cues)
             Assert.Contains(ui.Texts, Function(t) t.Contains("このデータはプロジェクトデータではありません。"))
+            ui.Handle("ToolStripMenuItem_File_Save_Click")
+            Assert.Contains("一度名前をつけて保存をして下さい。", ui.Texts.Last())
+            Assert.Equal("not a project at all", File.ReadAllText(other))
         End Using
     End Sub
 
@@ -93,6 +96,11 @@ Public Class FileTests
             recent.DropDownItems(0).PerformClick()
             Assert.Single(ui.Cues)
             Assert.Equal(path, ui.Form.filePath)
+            File.WriteAllText(path, "no longer a project")
+            recent.DropDownItems(0).PerformClick()
+            Assert.Equal("ColorControllerLite (無題)", ui.Form.Text)
+            ui.Handle("ToolStripMenuItem_File_Save_Click")
+            Assert.Equal("no longer a project", File.ReadAllText(path))
             recent.DropDownItems(1).PerformClick()
             Assert.DoesNotContain(gone, ui.Form.fileHistory)
             Assert.DoesNotContain(gone, recent.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text))

@@ -198,6 +198,19 @@ Public Class GraphTests
             Assert.Equal(red.ToString(), g.Rows(6).Cells(1).Value.ToString())
             Edit(g, 2, "")
             Assert.Equal("0:0:30", g.Rows(2).Cells(1).Value)
+
+            ' Start and end edits test the span the cue will have; a move past the other cue keeps
+            ' the list in time order and the grid on the cue.
+            Edit(g, 1, "0:2:55")
+            Assert.Equal(600, cue.StartTime)
+            Assert.Equal("0:1:0", g.Rows(1).Cells(1).Value)
+            Edit(g, 1, "0:4:0")
+            Assert.Same(cue, ui.Cues(1))
+            Assert.Equal(1, Selected(ui))
+            Edit(g, 3, "0:3:20")
+            Assert.Equal(2700, cue.EndTime)
+            Edit(g, 3, "0:4:40")
+            Assert.Equal(2500, cue.StartTime)
         End Using
     End Sub
 

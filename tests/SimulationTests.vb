@@ -20,6 +20,12 @@ Public Class SimulationTests
             fast.PerformClick()
             Assert.Equal(0, (ui.Form.simulateTotalCounter - stoppedAt) Mod 2)
             Assert.Equal(0, panel.fastPlayButtonState)
+            ' Without a B mark fast play stops by itself at the last cue's end, though it steps over it.
+            Dim last As Integer = ui.Cues(0).EndTime
+            ui.Form.simulateTotalCounter = last - 11
+            fast.PerformClick()
+            Assert.True(WaitFor(Function() panel.fastPlayButtonState = 0))
+            Assert.InRange(ui.Form.simulateTotalCounter, last, last + 3)
 
             ui.Handle("simulateResetButton_Click")
             Assert.Equal(Color.Black.ToArgb(), ui.Form.simulateCurrentColor.ToArgb())
