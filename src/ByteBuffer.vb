@@ -64,7 +64,7 @@ Public Class ByteBuffer
     End Function
 
     Public Function toArray() As Byte()
-        Return Buffer
+        Return Buffer.Take(Count).ToArray()
     End Function
 
 End Class

@@ -121,12 +121,13 @@ Public Class ColorPaletteWindow
         'キーが押された時の処理
         If e.Shift Then keycodes = keycodes Or K_SHIFT
 
-        ' KeyData includes modifier bits, so Shift+R still sets the R flag.
-        If (e.KeyData And Keys.R) = Keys.R Then
+        ' KeyCode leaves out the modifier bits, so Shift+R still sets the R flag, and only the
+        ' R, G and B keys themselves set a flag that KeyUp clears.
+        If e.KeyCode = Keys.R Then
             keycodes = keycodes Or K_R
-        ElseIf (e.KeyData And Keys.G) = Keys.G Then
+        ElseIf e.KeyCode = Keys.G Then
             keycodes = keycodes Or K_G
-        ElseIf (e.KeyData And Keys.B) = Keys.B Then
+        ElseIf e.KeyCode = Keys.B Then
             keycodes = keycodes Or K_B
         End If
 
@@ -283,8 +284,9 @@ Public Class ColorPaletteWindow
     End Sub
 
     Private Sub palette_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pallette.MouseDown
-        updatePalleteCursor(e.X, e.Y)
+        ' The bar goes to the top first, so the boxes take the full-brightness colour it shows.
         subBarPoint = 0
+        updatePalleteCursor(e.X, e.Y)
         updateSubUpDown()
 
         'rgbテキストに色をセット
@@ -973,6 +975,8 @@ Public Class ColorPaletteWindow
         ' all four boxes.
         numericTextBoxBuffer = redUpDown.Value.ToString
 
+        ' The tables are rebuilt from the entered color first, because setSubBarPoint searches them.
+        createRGBtable2(Color.FromArgb(r, g, b))
         If r = 0 And g = 0 And b = 0 Then
             subBarPoint = SUBBAR_HEIGHT - 1
         ElseIf r = 255 And g = 255 And b = 255 Then
@@ -989,7 +993,6 @@ Public Class ColorPaletteWindow
         updateSubUpDown()
         ' The cross is placed from the top table entry, which is the full-brightness version of
         ' the entered color.
-        createRGBtable2(Color.FromArgb(r, g, b))
         updatePaletteCursorFromColor(Color.FromArgb(tableRed(SUBBAR_HEIGHT - 1), tableGreen(SUBBAR_HEIGHT - 1), tableBlue(SUBBAR_HEIGHT - 1)))
         beforNumericColor = Color.FromArgb(r, g, b)
         main.sendColorSimurateData(Color.FromArgb(CInt(redUpDown.Value), CInt(greenUpDown.Value), CInt(blueUpDown.Value)))
@@ -1013,6 +1016,7 @@ Public Class ColorPaletteWindow
 
         numericTextBoxBuffer = greenUpDown.Value.ToString
 
+        createRGBtable2(Color.FromArgb(r, g, b))
         If r = 0 And g = 0 And b = 0 Then
             subBarPoint = SUBBAR_HEIGHT - 1
         ElseIf r = 255 And g = 255 And b = 255 Then
@@ -1024,7 +1028,6 @@ Public Class ColorPaletteWindow
         End If
 
         updateSubUpDown()
-        createRGBtable2(Color.FromArgb(r, g, b))
         updatePaletteCursorFromColor(Color.FromArgb(tableRed(SUBBAR_HEIGHT - 1), tableGreen(SUBBAR_HEIGHT - 1), tableBlue(SUBBAR_HEIGHT - 1)))
         beforNumericColor = Color.FromArgb(r, g, b)
         main.sendColorSimurateData(Color.FromArgb(CInt(redUpDown.Value), CInt(greenUpDown.Value), CInt(blueUpDown.Value)))
@@ -1046,6 +1049,7 @@ Public Class ColorPaletteWindow
 
         numericTextBoxBuffer = blueUpDown.Value.ToString
 
+        createRGBtable2(Color.FromArgb(r, g, b))
         If r = 0 And g = 0 And b = 0 Then
             subBarPoint = SUBBAR_HEIGHT - 1
         ElseIf r = 255 And g = 255 And b = 255 Then
@@ -1057,7 +1061,6 @@ Public Class ColorPaletteWindow
         End If
 
         updateSubUpDown()
-        createRGBtable2(Color.FromArgb(r, g, b))
         updatePaletteCursorFromColor(Color.FromArgb(tableRed(SUBBAR_HEIGHT - 1), tableGreen(SUBBAR_HEIGHT - 1), tableBlue(SUBBAR_HEIGHT - 1)))
         beforNumericColor = Color.FromArgb(r, g, b)
         main.sendColorSimurateData(Color.FromArgb(CInt(redUpDown.Value), CInt(greenUpDown.Value), CInt(blueUpDown.Value)))
@@ -1142,7 +1145,9 @@ Public Class ColorPaletteWindow
 
         If history.Count > 0 Then
             For i = 0 To history.Count - 1
-                g.FillRectangle(New SolidBrush(history(i)), 2 + i * 15, 2, 10, 10)
+                Using sb As New SolidBrush(history(i))
+                    g.FillRectangle(sb, 2 + i * 15, 2, 10, 10)
+                End Using
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
             Next
         End If
@@ -1199,7 +1204,9 @@ Public Class ColorPaletteWindow
 
         If userColorList.Count > 0 Then
             For i = 0 To userColorList.Count - 1
-                g.FillRectangle(New SolidBrush(userColorList(i)), 2 + i * 15, 2, 10, 10)
+                Using sb As New SolidBrush(userColorList(i))
+                    g.FillRectangle(sb, 2 + i * 15, 2, 10, 10)
+                End Using
                 g.DrawRectangle(Pens.Black, 2 + i * 15, 2, 10, 10)
             Next
         End If
@@ -1268,13 +1275,13 @@ Public Class ColorPaletteWindow
 
             For loop1 = 0 To maxTable.Length - 1
                 If maxTable(loop1) = tmp Then
-                    subBarPoint = SUBBAR_HEIGHT - loop1
+                    subBarPoint = SUBBAR_HEIGHT - 1 - loop1
                     updateSubUpDown()
                     Return
                 End If
 
                 If maxTable(loop1) > tmp Then
-                    subBarPoint = SUBBAR_HEIGHT - (loop1 - 1)
+                    subBarPoint = SUBBAR_HEIGHT - 1 - (loop1 - 1)
                     If subBarPoint < 0 Then
                         subBarPoint = 0
                     End If
@@ -1287,7 +1294,7 @@ Public Class ColorPaletteWindow
 
             For loop1 = 0 To maxTable.Length - 1
                 If maxTable(loop1) = minsa Then
-                    subBarPoint = SUBBAR_HEIGHT - loop1
+                    subBarPoint = SUBBAR_HEIGHT - 1 - loop1
                     updateSubUpDown()
                     Return
                 End If

@@ -311,7 +311,8 @@ Friend NotInheritable Class DeviceManagement
 
                     ' Get the String containing the devicePathName.
 
-                    devicePathName = Marshal.PtrToStringAuto(pdevicePathName)
+                    ' A failed second call leaves the buffer unfilled, so no path is read from it.
+                    If success Then devicePathName = Marshal.PtrToStringAuto(pdevicePathName)
 
                     ' Debug output only; it is compiled out of Release builds.
                     Debug.WriteLine("DevicePathName: " + devicePathName)
@@ -324,7 +325,7 @@ Friend NotInheritable Class DeviceManagement
                     ' Set a flag to indicate that the device was found.
                     ' Don't return immediately because there might be more than one instance of the device attached.
 
-                    deviceFound = True
+                    If success Then deviceFound = True
 
                 End If
 

@@ -220,7 +220,7 @@ Partial Public Class MainForm
 
         ' The history keeps at most five paths, with the most recent first. A reopened path moves
         ' to the front instead of appearing twice.
-        If fileHistory.Count >= 5 Then
+        If fileHistory.Count >= 5 And fileHistory.IndexOf(path) < 0 Then
             fileHistory.RemoveAt(fileHistory.Count - 1)
         End If
 
@@ -300,7 +300,13 @@ Partial Public Class MainForm
         ' Loading again through addFileHistoryList moves this path to the front of the history.
         readFile(filePath, -1)
 
-        If analyzeProjectData(byteBuffer.toArray) = False Then
+        Dim loaded As Boolean = False
+        Try
+            loaded = analyzeProjectData(byteBuffer.toArray)
+        Catch ex As Exception
+            initProjectParameter()
+        End Try
+        If loaded = False Then
             filePath = "無題"
             okDialog.setParameter("エラー", "ファイルの読み込みに失敗しました。")
             okDialog.ShowDialog()
@@ -463,7 +469,7 @@ Partial Public Class MainForm
         Next
 
         If colorObjectList.Count = 0 Then
-            For i = 0 To colorLoopList.Count - 1
+            For i = colorLoopList.Count - 1 To 0 Step -1
                 colorLoopList.RemoveAt(i)
             Next
         End If

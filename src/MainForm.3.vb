@@ -82,7 +82,9 @@ Partial Public Class MainForm
 
     Private Sub grabColorPanel_paint(sender As Object, e As PaintEventArgs)
         Dim g As Graphics = e.Graphics
-        g.FillRectangle(New SolidBrush(grabColor), 0, 0, grabColorPanel.Width, grabColorPanel.Height)
+        Using br As New SolidBrush(grabColor)
+            g.FillRectangle(br, 0, 0, grabColorPanel.Width, grabColorPanel.Height)
+        End Using
     End Sub
 
     Private Sub colorBox_Paint(sender As Object, e As PaintEventArgs) Handles colorBox.Paint

@@ -134,7 +134,8 @@ Partial Public Class MainForm
                 End If
             ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
                 If Me.SimulationControlPanel.getBbuttonStatus Then
-                    Me.graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
+                    ' The empty menu is made once, not again on every move.
+                    If Me.graphAreaPanel.ContextMenuStrip Is graphAreaPanelContextMenuStrip Then Me.graphAreaPanel.ContextMenuStrip = New ContextMenuStrip()
                     simulate_B_point = Me.getCircleStartTime + Me.indexOfTimeLine
                 End If
             End If
@@ -275,10 +276,11 @@ Partial Public Class MainForm
                                 Dim nowft As Integer
 
                                 ' This is a dry run: nothing changes unless every checked share is
-                                ' at least 1 and longer than its cue's FadeInTime.
+                                ' at least 1 and longer than its cue's FadeInTime. Walking back from
+                                ' the last cue, the gap that follows each earlier cue is stepped over.
                                 For li = Me.grabObjectIdList.Count - 1 To 0 Step -1
                                     Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
-                                    If li > 0 Then
+                                    If li < Me.grabObjectIdList.Count - 1 Then
                                         ip -= 1
                                     End If
                                     If Me.grabObjectPercentageList(ip) = 0 Then
@@ -343,7 +345,7 @@ Partial Public Class MainForm
                                 Dim nowft As Integer
 
 
-                                For li = Me.grabObjectIdList.Count - 1 To 0 Step -1
+                                For li = 0 To Me.grabObjectIdList.Count - 1
                                     Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                     If li > 0 Then
                                         ip += 1

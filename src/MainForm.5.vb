@@ -184,7 +184,8 @@ Partial Public Class MainForm
                 Angle = 360 - angleWidth
             End If
 
-            gr.FillPie(New SolidBrush(Color.FromArgb(48, Color.Blue)), canvas, getAngleOfDrawing(angleWidth), Angle)
+            ' A span that lies wholly on another circle is not highlighted on this one.
+            If r1.IntersectsWith(r2) Then gr.FillPie(New SolidBrush(Color.FromArgb(48, Color.Blue)), canvas, getAngleOfDrawing(angleWidth), Angle)
         End If
 
         ' The 8 px grey stroke hides the ragged outer edges of the pies.

@@ -540,7 +540,8 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Appends to colorObjectList and colorLoopList, so callers must clear them first. A buffer
-    ''' shorter than the layout makes BitConverter or the indexing throw.
+    ''' shorter than the layout makes BitConverter or the indexing throw, which the callers take
+    ''' as a refused file.
     ''' </summary>
     Private Function analyzeProjectData(ByVal buffer As Byte()) As Boolean
         Dim position As Integer = 0
@@ -673,7 +674,15 @@ Partial Public Class MainForm
                 filePath = .FileName
                 readFile(filePath, -1)
 
-                If analyzeProjectData(byteBuffer.toArray) = False Then
+                Dim loaded As Boolean = False
+                Try
+                    loaded = analyzeProjectData(byteBuffer.toArray)
+                Catch ex As Exception
+                    ' A truncated or damaged file is refused like any other, and what was read
+                    ' of it is cleared.
+                    initProjectParameter()
+                End Try
+                If loaded = False Then
                     ' The project stays untitled, so Save cannot overwrite the refused file.
                     filePath = "無題"
                     okDialog.setParameter("", "ファイルの読み込みに失敗しました。")
@@ -700,6 +709,7 @@ Partial Public Class MainForm
         Dim g As Graphics = e.Graphics
         Dim br As SolidBrush = New SolidBrush(simulateCurrentColor)
         g.FillRectangle(br, 0, 0, simulateColorBox.Width, simulateColorBox.Height)
+        br.Dispose()
     End Sub
 
     Private Sub ToolStripMenuItem_File_Exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_File_Exit.Click

@@ -118,6 +118,7 @@ Partial Public Class MainForm
                     ' column c_x.
                     If simulateDummyObjFirstRun Or Not nowIdx = simulateCurrentColorIndex Then
                         simulateDummyObjFirstRun = False
+                        If simulateCurrentColorBitmap IsNot Nothing Then simulateCurrentColorBitmap.Dispose()
                         simulateCurrentColorBitmap = New Bitmap(curSimulateObj.Duration, 10)
                         g = Graphics.FromImage(simulateCurrentColorBitmap)
                         If curSimulateObj.FadeInTime > 0 Then
@@ -127,12 +128,14 @@ Partial Public Class MainForm
                             fadeInGradBrush = New Drawing2D.LinearGradientBrush(fadeInRect, simulateLastColor, CType(curSimulateObj.BaseColor, Color), Drawing2D.LinearGradientMode.Horizontal)
                             fadeInGradBrush.GammaCorrection = True
                             g.FillRectangle(fadeInGradBrush, fadeInRect)
+                            fadeInGradBrush.Dispose()
 
                             If curSimulateObj.Duration - curSimulateObj.FadeInTime > 0 Then
                                 fadeInRect = New Rectangle(curSimulateObj.FadeInTime, 0, curSimulateObj.Duration - curSimulateObj.FadeInTime, 10)
                                 fadeInGradBrush = New Drawing2D.LinearGradientBrush(fadeInRect, CType(curSimulateObj.BaseColor, Color), CType(curSimulateObj.BaseColor, Color), Drawing2D.LinearGradientMode.Horizontal)
                                 fadeInGradBrush.GammaCorrection = True
                                 g.FillRectangle(fadeInGradBrush, fadeInRect)
+                                fadeInGradBrush.Dispose()
                             End If
 
                             If curSimulateObj.FadeOutTime > 0 Then
@@ -142,19 +145,23 @@ Partial Public Class MainForm
                                 fadeInGradBrush = New Drawing2D.LinearGradientBrush(fadeInRect, CType(curSimulateObj.BaseColor, Color), CType(curSimulateObj.FadeOutColor, Color), Drawing2D.LinearGradientMode.Horizontal)
                                 fadeInGradBrush.GammaCorrection = True
                                 g.FillRectangle(fadeInGradBrush, fadeInRect)
+                                fadeInGradBrush.Dispose()
                             End If
                         Else
                             fadeInRect = New Rectangle(0, 0, curSimulateObj.Duration, 10)
                             fadeInGradBrush = New Drawing2D.LinearGradientBrush(fadeInRect, CType(curSimulateObj.BaseColor, Color), CType(curSimulateObj.BaseColor, Color), Drawing2D.LinearGradientMode.Horizontal)
                             fadeInGradBrush.GammaCorrection = True
                             g.FillRectangle(fadeInGradBrush, fadeInRect)
+                            fadeInGradBrush.Dispose()
                             If curSimulateObj.FadeOutTime > 0 Then
                                 fadeInRect = New Rectangle(curSimulateObj.Duration - curSimulateObj.FadeOutTime, 0, curSimulateObj.FadeOutTime, 10)
                                 fadeInGradBrush = New Drawing2D.LinearGradientBrush(fadeInRect, CType(curSimulateObj.BaseColor, Color), CType(curSimulateObj.FadeOutColor, Color), Drawing2D.LinearGradientMode.Horizontal)
                                 fadeInGradBrush.GammaCorrection = True
                                 g.FillRectangle(fadeInGradBrush, fadeInRect)
+                                fadeInGradBrush.Dispose()
                             End If
                         End If
+                        g.Dispose()
                         simulateCurrentColorIndex = nowIdx
                     End If
 
@@ -221,7 +228,8 @@ Partial Public Class MainForm
     Private Sub stopSimulateTimer(Optional ByVal flag As Boolean = False)
         ' The timer is disposed and released here. setSimulateStartStatus creates a new one only
         ' when this field is Nothing.
-        simulationTimer.Dispose()
+        ' A tick already queued when playback stopped can stop it again, with the timer gone.
+        If simulationTimer IsNot Nothing Then simulationTimer.Dispose()
         simulationTimer = Nothing
         isSimulate = False
         switchSimulateControl(True)

@@ -210,7 +210,6 @@ Partial Public Class MainForm
                             ' untouched is not taken as a ready status.
                             readData(1) = &HFF
                             myWinUsbDevice.Do_Control_Read_Transfer(readData, &H1, &H0, &H0, CType(readData.Length, UInt16))
-                            readData(1) = &H0
                             Threading.Thread.Sleep(1000)
                             transStep += 1
                         Case 4
@@ -422,7 +421,9 @@ Partial Public Class MainForm
         Dim g As Graphics = e.Graphics
 
         Dim rect As RectangleF = g.VisibleClipBounds
-        g.FillRectangle(New SolidBrush(colorOffset), rect)
+        Using br As New SolidBrush(colorOffset)
+            g.FillRectangle(br, rect)
+        End Using
         g.DrawRectangle(Pens.Black, 0, 0, colorOffsetPanel.Width - 1, colorOffsetPanel.Height - 1)
     End Sub
 
@@ -632,6 +633,7 @@ Partial Public Class MainForm
         pt1 = New Point(graphAreaBasePanel.Width / 2, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 20 * windowHeightMag))
         pt2 = New Point(graphAreaBasePanel.Width / 2 - 40, graphAreaBasePanel.Height / 2 - (graphAreaPanel.Height / 2 + 60 * windowHeightMag))
         g.DrawLine(pen, pt1, pt2)
+        pen.Dispose()
 
         ' 下の三角形
         ptr(0).X = (graphAreaBasePanel.Width >> 1) - 7
@@ -717,6 +719,7 @@ Partial Public Class MainForm
             End If
             g.DrawString(strAry(i), timeCodeFont, Brushes.Black, (graphAreaBasePanel.Width >> 1) - (graphAreaPanel.Width >> 1) - 15 - 25, (graphAreaBasePanel.Height >> 1) - (y >> 1) + (timeCodeFont.Height + 3) * i)
         Next
+        timeCodeFont.Dispose()
     End Sub
 
 End Class

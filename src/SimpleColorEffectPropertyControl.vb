@@ -146,7 +146,9 @@ Public Class SimpleColorEffectPropertyControl
                 If drawFlag Then
                     ' Width and height minus 2 leave a gap so the swatch's white border stays
                     ' inside the cell.
-                    g.FillRectangle(New SolidBrush(setColor), e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    Using br As New SolidBrush(setColor)
+                        g.FillRectangle(br, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
+                    End Using
                     g.DrawRectangle(Pens.White, e.CellBounds.X, e.CellBounds.Y, e.CellBounds.Width - 2, e.CellBounds.Height - 2)
 
                     ' 背景以外の描画を行う
@@ -167,9 +169,13 @@ Public Class SimpleColorEffectPropertyControl
             If e.RowIndex Mod 2 = 0 Then
                 ' Even rows take the default back colour and odd rows the alternating grey from
                 ' the designer, so the cell looks unselected.
-                g.FillRectangle(New SolidBrush(DataGridView.DefaultCellStyle.BackColor), e.CellBounds)
+                Using br As New SolidBrush(DataGridView.DefaultCellStyle.BackColor)
+                    g.FillRectangle(br, e.CellBounds)
+                End Using
             Else
-                g.FillRectangle(New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor), e.CellBounds)
+                Using br As New SolidBrush(DataGridView.AlternatingRowsDefaultCellStyle.BackColor)
+                    g.FillRectangle(br, e.CellBounds)
+                End Using
             End If
             ' The text is drawn by hand, since ContentForeground is removed before e.Paint below.
             g.DrawString(CELL_STR_TABLE(e.RowIndex), DataGridView.DefaultCellStyle.Font, Brushes.Black, New Point(e.CellBounds.X + 1, e.CellBounds.Y + 4))
@@ -301,6 +307,11 @@ Public Class SimpleColorEffectPropertyControl
                                     okDialog.setParameter("", "全体の長さがFadeInTimeより小さくなります。")
                                     okDialog.ShowDialog()
                                     errFlg = True
+                                ElseIf (Me.viewObject.StartTime + Common.timeCodeStringToInteger(strTime)) > main.timeline_len Then
+                                    ' タイムラインコマンド領域の範囲チェック
+                                    okDialog.setParameter("", "指定された時間は配置可能な時間ではありません。")
+                                    okDialog.ShowDialog()
+                                    errFlg = True
                                 End If
                             ElseIf selectRow = Cells.END_TIME Then     ' ビューオブジェクトのエンド位置なら
                                 ' タイムラインコマンド領域の相交判定
@@ -309,7 +320,7 @@ Public Class SimpleColorEffectPropertyControl
                                     okDialog.setParameter("", "指定された時間には既にデータが存在します。")
                                     okDialog.ShowDialog()
                                     errFlg = True
-                                ElseIf (Common.timeCodeStringToInteger(strTime) - Me.viewObject.Duration) < 0 Then
+                                ElseIf (Common.timeCodeStringToInteger(strTime) - Me.viewObject.Duration) < 0 Or Common.timeCodeStringToInteger(strTime) > main.timeline_len Then
                                     ' タイムラインコマンド領域の範囲チェック
                                     ' 入力データの不正
                                     okDialog.setParameter("", "指定された時間は配置可能な時間ではありません。")
@@ -393,9 +404,10 @@ Public Class SimpleColorEffectPropertyControl
                         ' タイムコード設定
                         DataGridView.Rows(Cells.FADE_IN_TIME).Cells(selectColumn).Value = Common.timeCodeIntegerToString(Me.viewObject.FadeInTime, "H:m:s:x")
                     ElseIf selectRow = Cells.BASE_COLOR_R Then
-                        timeBuf = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, Integer)
                         ' Color.FromArgb accepts 0 to 255 per channel; a value out of range leaves
-                        ' the colour unchanged and the old value comes back.
+                        ' the colour unchanged and the old value comes back. A run of digits too long
+                        ' for an Integer is capped at 256 so that it is refused the same way.
+                        timeBuf = Math.Min(CDbl(DataGridView.Rows(selectRow).Cells(selectColumn).Value), 256)
                         If timeBuf < 0 Or timeBuf > 255 Then
                             okDialog.setParameter("", "入力された値が規定値外です。")
                             okDialog.ShowDialog()
@@ -407,7 +419,7 @@ Public Class SimpleColorEffectPropertyControl
                             DataGridView.Refresh()
                         End If
                     ElseIf selectRow = Cells.BASE_COLOR_G Then
-                        timeBuf = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, Integer)
+                        timeBuf = Math.Min(CDbl(DataGridView.Rows(selectRow).Cells(selectColumn).Value), 256)
                         If timeBuf < 0 Or timeBuf > 255 Then
                             okDialog.setParameter("", "入力された値が規定値外です。")
                             okDialog.ShowDialog()
@@ -418,7 +430,7 @@ Public Class SimpleColorEffectPropertyControl
                             DataGridView.Refresh()
                         End If
                     ElseIf selectRow = Cells.BASE_COLOR_B Then
-                        timeBuf = CType(DataGridView.Rows(selectRow).Cells(selectColumn).Value, Integer)
+                        timeBuf = Math.Min(CDbl(DataGridView.Rows(selectRow).Cells(selectColumn).Value), 256)
                         If timeBuf < 0 Or timeBuf > 255 Then
                             okDialog.setParameter("", "入力された値が規定値外です。")
                             okDialog.ShowDialog()

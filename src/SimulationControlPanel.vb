@@ -104,6 +104,7 @@ Public Class SimulationControlPanel
         ' State 0 means stopped, with the play image showing. Image.FromFile throws if the file is
         ' missing beside the executable, and the state assignment after it is then skipped, so the
         ' state changes only when the image loads.
+        Dim oldImage As Image = Me.playButton.Image
         If (Me.playButtonState = 0) Then
 
             '現在停止状態のため再生状態へ移行
@@ -117,6 +118,8 @@ Public Class SimulationControlPanel
             Me.playButtonState = 0
 
         End If
+        ' The image it replaces is released, with the file it was read from.
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -127,6 +130,7 @@ Public Class SimulationControlPanel
     ''' </summary>
     Public Sub changePlayButtonImage(ByVal state As Integer)
 
+        Dim oldImage As Image = Me.playButton.Image
         If (state = 0) Then
 
             Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "play.jpg"))
@@ -138,6 +142,7 @@ Public Class SimulationControlPanel
             Me.playButtonState = 1
 
         End If
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
 
     End Sub
@@ -148,6 +153,7 @@ Public Class SimulationControlPanel
     ''' </summary>
     Public Sub changeFastPlayButtonImage()
 
+        Dim oldImage As Image = Me.fastPlayButton.Image
         If (Me.fastPlayButtonState = 0) Then
 
             '現在停止状態のため再生状態へ移行
@@ -161,6 +167,7 @@ Public Class SimulationControlPanel
             Me.fastPlayButtonState = 0
 
         End If
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -169,6 +176,7 @@ Public Class SimulationControlPanel
     ''' </summary>
     Public Sub changeFastPlayButtonImage(ByVal state As Integer)
 
+        Dim oldImage As Image = Me.fastPlayButton.Image
         If (state = 0) Then
 
             Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "fastplay.jpg"))
@@ -180,6 +188,7 @@ Public Class SimulationControlPanel
             Me.fastPlayButtonState = 1
 
         End If
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -292,13 +301,16 @@ Public Class SimulationControlPanel
         '選択状態かどうか
         If (Me.getAbuttonStatus = True) Then
 
-            gr.FillRectangle(New SolidBrush(Color.FromArgb(230, 230, 230)), gr.VisibleClipBounds)
+            Using br As New SolidBrush(Color.FromArgb(230, 230, 230))
+                gr.FillRectangle(br, gr.VisibleClipBounds)
+            End Using
 
             ' &HF is 15 pixels, the top half of a 30-pixel button, shaded darker toward the top.
             Dim rect = New Rectangle(0, 0, Me.aButton.Width, &HF)
             Dim gb = New Drawing2D.LinearGradientBrush(rect, Color.FromArgb(180, 180, 180), Color.FromArgb(230, 230, 230), Drawing2D.LinearGradientMode.Vertical)
 
             gr.FillRectangle(gb, rect)
+            gb.Dispose()
 
             ' Subtracting 1 keeps the right and bottom edges of the 1-pixel outline inside the
             ' control.
@@ -311,6 +323,7 @@ Public Class SimulationControlPanel
             Dim gb = New SolidBrush(Color.FromArgb(&HFF, &HFF, &HFF))
 
             gr.FillRectangle(gb, 0, 0, Me.aButton.Width, Me.aButton.Height)
+            gb.Dispose()
             gr.DrawRectangle(Pens.Black, 0, 0, Me.aButton.Width - 1, Me.aButton.Height - 1)
             gr.DrawString("A", Me.ft, Brushes.Black, (Me.aButton.Width >> 1) - 7, (Me.aButton.Height >> 1) - 7)
         End If
@@ -327,12 +340,15 @@ Public Class SimulationControlPanel
         '選択状態かどうか
         If (Me.getBbuttonStatus = True) Then
 
-            gr.FillRectangle(New SolidBrush(Color.FromArgb(230, 230, 230)), gr.VisibleClipBounds)
+            Using br As New SolidBrush(Color.FromArgb(230, 230, 230))
+                gr.FillRectangle(br, gr.VisibleClipBounds)
+            End Using
 
             Dim rect = New Rectangle(0, 0, Me.aButton.Width, &HF)
             Dim gb = New Drawing2D.LinearGradientBrush(rect, Color.FromArgb(180, 180, 180), Color.FromArgb(230, 230, 230), Drawing2D.LinearGradientMode.Vertical)
 
             gr.FillRectangle(gb, rect)
+            gb.Dispose()
 
             gr.DrawRectangle(Pens.Black, 0, 0, Me.bButton.Width - 1, Me.bButton.Height - 1)
             gr.DrawString("B", Me.ft, Brushes.Black, (Me.bButton.Width >> 1) - 6, (Me.bButton.Height >> 1) - 6)
@@ -342,6 +358,7 @@ Public Class SimulationControlPanel
             Dim gb = New SolidBrush(Color.FromArgb(&HFF, &HFF, &HFF))
 
             gr.FillRectangle(gb, 0, 0, Me.bButton.Width, Me.bButton.Height)
+            gb.Dispose()
             gr.DrawRectangle(Pens.Black, 0, 0, Me.bButton.Width - 1, Me.bButton.Height - 1)
             gr.DrawString("B", Me.ft, Brushes.Black, (Me.bButton.Width >> 1) - 7, (Me.bButton.Height >> 1) - 7)
 

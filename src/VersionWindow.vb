@@ -31,6 +31,7 @@ Public Class VersionWindow
         g.DrawString("本ソフトウェアは、日本国において制定又は批准されている著作権法および著", font, Brushes.Black, 0, 5)
         g.DrawString("作権に関する条約をはじめ、その他の知的財産権に関する法律ならびに条約によ", font, Brushes.Black, 0, 17)
         g.DrawString("って保護されています。", font, Brushes.Black, 0, 29)
+        font.Dispose()
     End Sub
 
 #End Region

@@ -78,6 +78,17 @@ Public Class FileTests
             ui.Handle("ToolStripMenuItem_File_Save_Click")
             Assert.Contains("一度名前をつけて保存をして下さい。", ui.Texts.Last())
             Assert.Equal("not a project at all", File.ReadAllText(other))
+
+            ' A project cut short is refused too, and nothing of it stays.
+            Dim cut = TempProject("cut.prj")
+            File.WriteAllBytes(cut, File.ReadAllBytes(path).Take(30).ToArray())
+            ui.AnswerFileDialog(cut)
+            ui.Handle("ToolStripMenuItem_File_Load_Click")
+            Assert.Contains("ファイルの読み込みに失敗しました。", ui.Texts.Last())
+            Assert.Empty(ui.Cues)
+            Dim buffer As New ByteBuffer(8)
+            buffer.add(1)
+            Assert.Equal({CByte(1)}, buffer.toArray())
         End Using
     End Sub
 

@@ -75,12 +75,43 @@ Public Class GraphTests
             ui.Pointer(70, MouseButtons.Left, "MouseUp")
             Assert.All(Enumerable.Range(0, 2), Sub(i) Assert.InRange(CInt(ui.Cues(i).StartTime - starts(i)), 190, 210))
 
+            ' Either edge of the block stretches when each cue's own share stays longer than its
+            ' fade-in, however short the gap between them.
+            ui.Cues(0).StartTime = 600 : ui.Cues(0).EndTime = 900
+            ui.Cues(1).StartTime = 1000 : ui.Cues(1).EndTime = 1300 : ui.Cues(1).FadeInTime = 200
+            ui.Pointer(32.5, MouseButtons.Left, "MouseDown")
+            ui.Pointer(27.5, MouseButtons.Left)
+            ui.Pointer(27.5, MouseButtons.Left, "MouseUp")
+            Assert.InRange(CInt(ui.Cues(0).StartTime), 490, 510)
+            Assert.Equal(1300, CInt(ui.Cues(1).EndTime))
+            ui.Pointer(62.5, MouseButtons.Left, "MouseDown")
+            ui.Pointer(67.5, MouseButtons.Left)
+            ui.Pointer(67.5, MouseButtons.Left, "MouseUp")
+            Assert.InRange(CInt(ui.Cues(1).EndTime), 1390, 1410)
+
             ui.Result = DialogResult.Cancel
             ui.Handle("MainForm_KeyDown", New KeyEventArgs(Keys.Delete))
             Assert.Equal(2, ui.Cues.Count)
             ui.Result = DialogResult.OK
             ui.Handle("MainForm_KeyDown", New KeyEventArgs(Keys.Delete))
             Assert.Empty(ui.Cues)
+
+            ' A band being drawn while playback shows the next circle leaves that circle unshaded.
+            ui.DropColour(350)
+            ui.Pointer(10, MouseButtons.Left, "MouseDown")
+            ui.Pointer(40, MouseButtons.Left)
+            ui.Form.simulateTotalCounter = ui.Form.circleTime + 100
+            Dim play As Button = GetMember(ui.Control(Of SimulationControlPanel)("SimulationControlPanel"), "playButton")
+            play.PerformClick()
+            Dim panel = ui.Control(Of Control)("graphAreaPanel")
+            Dim shot As New Bitmap(panel.Width, panel.Height)
+            Using g = Graphics.FromImage(shot)
+                Invoke(ui.Form, "graphAreaPanel_Paint", panel, New PaintEventArgs(g, panel.ClientRectangle))
+            End Using
+            play.PerformClick()
+            ui.Pointer(40, MouseButtons.Left, "MouseUp")
+            Dim p = ui.RingPoint(200)
+            Assert.Equal(Color.DarkGray.ToArgb(), shot.GetPixel(p.X, p.Y).ToArgb())
         End Using
     End Sub
 
@@ -211,6 +242,13 @@ Public Class GraphTests
             Assert.Equal(2700, cue.EndTime)
             Edit(g, 3, "0:4:40")
             Assert.Equal(2500, cue.StartTime)
+
+            ' Neither a new end nor a new length may take the cue past the timeline.
+            Edit(g, 3, "24:0:1")
+            Assert.Equal(2800, cue.EndTime)
+            Assert.Contains("指定された時間は配置可能な時間ではありません。", ui.Texts.Last())
+            Edit(g, 2, "24:0:0")
+            Assert.Equal(2800, cue.EndTime)
         End Using
     End Sub
 

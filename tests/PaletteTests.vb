@@ -26,12 +26,21 @@ Public Class PaletteTests
             GetMember(pw, "subUpDown").Value = 50
             Assert.InRange(CInt(pw.getColor().B), 120, 135)
 
-            Dim green = pw.getColor().G
+            ' A numpad digit shares bits with B but leaves no channel flag behind.
+            Invoke(pw, "ColorPaletteWindow_KeyDown", pw, New KeyEventArgs(Keys.NumPad2))
+            Invoke(pw, "ColorPaletteWindow_KeyUp", pw, New KeyEventArgs(Keys.NumPad2))
+            Dim green = pw.getColor().G, blue = pw.getColor().B
             Invoke(pw, "ColorPaletteWindow_KeyDown", pw, New KeyEventArgs(Keys.G))
             Invoke(pw, "ColorPaletteWindow_KeyDown", pw, New KeyEventArgs(Keys.Up))
             Invoke(pw, "ColorPaletteWindow_KeyUp", pw, New KeyEventArgs(Keys.Up))
             Invoke(pw, "ColorPaletteWindow_KeyUp", pw, New KeyEventArgs(Keys.G))
             Assert.Equal(green + 1, pw.getColor().G)
+            Assert.Equal(blue, pw.getColor().B)
+
+            ' A box edit that makes its channel the largest puts the bar by the new colour.
+            pw.setColorParam(Color.FromArgb(100, 81, 64))
+            GetMember(pw, "greenUpDown").Value = 200
+            Assert.InRange(CInt(GetMember(pw, "subUpDown").Value), 77, 79)
         End Using
     End Sub
 

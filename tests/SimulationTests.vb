@@ -26,6 +26,9 @@ Public Class SimulationTests
             fast.PerformClick()
             Assert.True(WaitFor(Function() panel.fastPlayButtonState = 0))
             Assert.InRange(ui.Form.simulateTotalCounter, last, last + 3)
+            ' A tick queued before that stop finds playback stopped already.
+            Invoke(ui.Form, "simulateTick")
+            Assert.Equal(0, panel.fastPlayButtonState)
 
             ui.Handle("simulateResetButton_Click")
             Assert.Equal(Color.Black.ToArgb(), ui.Form.simulateCurrentColor.ToArgb())
