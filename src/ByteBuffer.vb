@@ -48,6 +48,8 @@ Public Class ByteBuffer
             End If
             Buffer(index) = b
         Catch ex As Exception
+            ' The caller learns that the write was not made.
+            Throw
         End Try
     End Sub
 

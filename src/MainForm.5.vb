@@ -46,20 +46,24 @@ Partial Public Class MainForm
 
             ' Type 1 objects are drawn 20 px inside the rim. On a 400 px canvas that is a 359 px
             ' pie starting at 20, so the outer band of the rim stays grey.
-            If CType(viewObjectTypeList(i), Integer) = 1 Then
-                gr.FillPie(New SolidBrush(tmp.BaseColor), New Rectangle(canvas.X + barWidth, canvas.Y + barWidth, canvas.Width - barWidth * 2, canvas.Height - barWidth * 2), _
-                            Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
-                            viewObjectPieParamList(i).AngleSize)
-            Else
-                gr.FillPie(New SolidBrush(tmp.BaseColor), canvas, _
-                           Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
-                           viewObjectPieParamList(i).AngleSize)
-            End If
+            Using br As New SolidBrush(tmp.BaseColor)
+                If CType(viewObjectTypeList(i), Integer) = 1 Then
+                    gr.FillPie(br, New Rectangle(canvas.X + barWidth, canvas.Y + barWidth, canvas.Width - barWidth * 2, canvas.Height - barWidth * 2), _
+                                Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
+                                viewObjectPieParamList(i).AngleSize)
+                Else
+                    gr.FillPie(br, canvas, _
+                               Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
+                               viewObjectPieParamList(i).AngleSize)
+                End If
+            End Using
 
             If tmp.FadeInTime > 0 Then
-                gr.FillPie(New SolidBrush(drawColor), fadeRect, _
-                           Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
-                           viewObjectPieParamList(i).AngleSize)
+                Using br As New SolidBrush(drawColor)
+                    gr.FillPie(br, fadeRect, _
+                               Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
+                               viewObjectPieParamList(i).AngleSize)
+                End Using
             End If
 
             ' This must follow the fade fill, because an object's fade band is painted in the
@@ -90,6 +94,7 @@ Partial Public Class MainForm
                                                   (graphAreaPanel.Height >> 1) + 12), _
                         getAngleOfDrawing(viewObjectPieParamList(selectOb).StartAngle), _
                         viewObjectPieParamList(selectOb).AngleSize)
+                linePen.Dispose()
             End If
         End If
 
@@ -111,6 +116,7 @@ Partial Public Class MainForm
                                                   (graphAreaPanel.Height >> 1) + 12), _
                                         getAngleOfDrawing(viewObjectPieParamList(viewOb).StartAngle), _
                                         viewObjectPieParamList(viewOb).AngleSize)
+                linePen.Dispose()
 
                 tmp = Nothing
             End If
@@ -153,6 +159,7 @@ Partial Public Class MainForm
                                                   (graphAreaPanel.Width >> 1) + 12, _
                                                   (graphAreaPanel.Height >> 1) + 12), _
                                         getAngleOfDrawing(angleWidth), Angle)
+                linePen.Dispose()
             End If
         End If
 
@@ -185,13 +192,18 @@ Partial Public Class MainForm
             End If
 
             ' A span that lies wholly on another circle is not highlighted on this one.
-            If r1.IntersectsWith(r2) Then gr.FillPie(New SolidBrush(Color.FromArgb(48, Color.Blue)), canvas, getAngleOfDrawing(angleWidth), Angle)
+            If r1.IntersectsWith(r2) Then
+                Using br As New SolidBrush(Color.FromArgb(48, Color.Blue))
+                    gr.FillPie(br, canvas, getAngleOfDrawing(angleWidth), Angle)
+                End Using
+            End If
         End If
 
         ' The 8 px grey stroke hides the ragged outer edges of the pies.
         linePen = New Pen(Color.LightGray, 8)
 
         gr.DrawEllipse(linePen, canvas)
+        linePen.Dispose()
 
         '計測点の円を描く
         gr.FillEllipse(Brushes.LightGray, New Rectangle((graphAreaPanel.Width >> 1) - graphAreaPanel.Width / 4 - 5, _
@@ -220,6 +232,7 @@ Partial Public Class MainForm
                     New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height))
         gr.DrawLine(basePen, New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height / 2), _
                     New Point(0, graphAreaPanel.Height / 2))
+        basePen.Dispose()
         ' 1° wedges mark each 30° position that is not already on one of the four spokes.
         gr.FillPie(Brushes.Black, canvas, 30, 1)
         gr.FillPie(Brushes.Black, canvas, 60, 1)
@@ -243,6 +256,8 @@ Partial Public Class MainForm
 
             drawAngle = (simulateTotalCounter - getCircleStartTime()) / ms_width
             gr.FillPie(drawBrush, canvas, getAngleOfDrawing(drawAngle), 1)
+            ' Only a brush made for the object under the cursor is released; Brushes.Red is shared.
+            If Not obj Is Nothing Then drawBrush.Dispose()
         End If
 
         ' The A and B markers are drawn only while their buttons are on and the point falls on
