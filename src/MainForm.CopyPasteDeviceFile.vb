@@ -400,12 +400,12 @@ Partial Public Class MainForm
     '設定に応じて処理を分ける
     '------------------------------------------------
     Private Sub updateDelegateWork()
-        If readBulkMode = 0 Then
-            ' In mode 0 the flag only records whether a buffer came back, not what it contains.
+        If readBulkMode = Def.READ_BULK_MODE.STEP_DATA Then
+            ' In STEP_DATA mode the flag only records whether a buffer came back, not what it contains.
             fCommunicateRecived = gbytRead_Buff Is Nothing = False
-        ElseIf readBulkMode = 1 Then '変更ファームばーじょんの取得
+        ElseIf readBulkMode = Def.READ_BULK_MODE.GET_VERSION Then '変更ファームばーじょんの取得
 
-            ' Mode 1 needs at least four bytes: three version numbers, then an optional character.
+            ' GET_VERSION needs at least four bytes: three version numbers, then an optional character.
             ' For example, bytes 1, 2, 3, 0 give "1.2.3".
             farmVersion = gbytRead_Buff(0) & "." & gbytRead_Buff(1) & "." & gbytRead_Buff(2)
             If (fShowVersionWindow) Then

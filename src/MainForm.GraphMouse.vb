@@ -94,7 +94,7 @@ Partial Public Class MainForm
 
     Private Sub ToolStripMenuItem_Help_VersionInformation_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem_Help_VersionInformation.Click
         If myDeviceDetected = True Then
-            readBulkMode = 1
+            readBulkMode = Def.READ_BULK_MODE.GET_VERSION
             farmVersion = ""
             fShowVersionWindow = True
             ' ReDim with upper bound 10 gives 11 bytes, indices 0–10. The mode and version flags
@@ -323,10 +323,10 @@ Partial Public Class MainForm
                     End If
                     If grabTimeDouble >= startTime And grabTimeDouble <= startTime + limitTime Then
                         grabEndTime = True
-                        grabEndDir = 0
+                        grabEndDir = Def.OBJECT_END_DIR.START
                     ElseIf grabTimeDouble <= endTime And grabTimeDouble >= endTime - limitTime Then
                         grabEndTime = True
-                        grabEndDir = 1
+                        grabEndDir = Def.OBJECT_END_DIR.END_
                     End If
                     Dim panelLoadcation As Point = graphAreaPanel.PointToScreen(New Point(0, 0))
                     Dim portRect As Rectangle = New Rectangle(panelLoadcation.X, panelLoadcation.Y, graphAreaPanel.Width, graphAreaPanel.Height)
@@ -378,10 +378,10 @@ Partial Public Class MainForm
 
                     If grabTimeDouble >= CDbl(.StartTime) And grabTimeDouble <= CDbl(.StartTime) + limitTime Then
                         grabEndTime = True
-                        grabEndDir = 0
+                        grabEndDir = Def.OBJECT_END_DIR.START
                     ElseIf grabTimeDouble <= CDbl(.EndTime) And grabTimeDouble >= CDbl(.EndTime) - limitTime Then
                         grabEndTime = True
-                        grabEndDir = 1
+                        grabEndDir = Def.OBJECT_END_DIR.END_
                     End If
                 End With
                 Me.refreshView()
@@ -405,7 +405,7 @@ Partial Public Class MainForm
         ' The label shows the edge being dragged, or the first object's start for a move.
         If grabObjectIdList.Count > 0 Then
             If grabEndTime Then
-                If grabEndDir = 0 Then
+                If grabEndDir = Def.OBJECT_END_DIR.START Then
                     activeTimelineLabel.Text = Common.timeCodeIntegerToString(colorObjectList.Item(grabObjectIdList.Item(0)).StartTime, "H:m:s:f")
                 Else
                     activeTimelineLabel.Text = Common.timeCodeIntegerToString(colorObjectList.Item(grabObjectIdList.Item(grabObjectIdList.Count - 1)).EndTime, "H:m:s:f")

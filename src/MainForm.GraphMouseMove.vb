@@ -257,7 +257,7 @@ Partial Public Class MainForm
                         ' Left-edge stretch: moving left (negative delta) lengthens the block. It
                         ' is applied only if the new start is not below 0 and the new span does
                         ' not intersect cues outside the grab.
-                        If Me.grabEndDir = 0 Then
+                        If Me.grabEndDir = Def.OBJECT_END_DIR.START Then
                             '左側
 
 

@@ -35,19 +35,19 @@ Partial Public Class MainForm
         gr.FillEllipse(Brushes.DarkGray, 5, 5, graphAreaPanel.Width - 11, graphAreaPanel.Height - 11)
 
         For i = 0 To viewObjectIndexList.Count - 1
-            ' Only a first object of type 1 gets the loop fade colour as its predecessor colour.
+            ' Only a first object of type DUMMY gets the loop fade colour as its predecessor colour.
             ' Every later object takes the colour of the one drawn before it.
-            If i = 0 And CType(viewObjectTypeList(i), Integer) = 1 Then
+            If i = 0 And viewObjectTypeList(i) = Def.VIEW_OBJECT_TYPE.DUMMY Then
                 drawColor = drawLoopFadeColor
             End If
 
             Dim tmp As Object = colorObjectList(viewObjectIndexList(i))
             Dim barWidth As Integer = 20
 
-            ' Type 1 objects are drawn 20 px inside the rim. On a 400 px canvas that is a 359 px
+            ' DUMMY objects are drawn 20 px inside the rim. On a 400 px canvas that is a 359 px
             ' pie starting at 20, so the outer band of the rim stays grey.
             Using br As New SolidBrush(tmp.BaseColor)
-                If CType(viewObjectTypeList(i), Integer) = 1 Then
+                If viewObjectTypeList(i) = Def.VIEW_OBJECT_TYPE.DUMMY Then
                     gr.FillPie(br, New Rectangle(canvas.X + barWidth, canvas.Y + barWidth, canvas.Width - barWidth * 2, canvas.Height - barWidth * 2), _
                                 Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
                                 viewObjectPieParamList(i).AngleSize)
@@ -423,7 +423,7 @@ Partial Public Class MainForm
 
     Private Sub scrollTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles scrollTimer.Tick
         If fTimerScrollRun = True Then
-            If timerScrollDir = 1 Then
+            If timerScrollDir = Def.DIR.LEFT Then
                 ' Stepping back stops once the value is within one SmallChange of zero, so it
                 ' never goes negative.
                 If (graphScrollBar.Value > 0) And (graphScrollBar.Value > graphScrollBar.SmallChange) Then

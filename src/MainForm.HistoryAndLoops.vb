@@ -10,21 +10,8 @@ Partial Public Class MainForm
     Public Delegate Sub updateColorOffsetDelegate(ByVal red As Byte, ByVal green As Byte, ByVal blue As Byte)
     Public Delegate Sub updateDelegate()
 
-    Public Enum playButtonStates
-        SIMULATE_PLAY = 1
-    End Enum
-    Public Enum fastPlayButtonStates
-        SIMULATE_FAST_PLAY = 1
-    End Enum
-    Public Enum transModeStates
-        TRANS_TYPE_RECIVE = 0
-        TRANS_TYPE_SEND = 1
-    End Enum
     Public Enum transStepStates
         TRANS_STEP_BEFORE_START = 0
-    End Enum
-    Public Enum bulkModeStates
-        BULK_MODE_OTHER = 0
     End Enum
 
     Private Function getUnitsTimeCodeString(ByVal time As Int32, ByVal cutFlag As Boolean) As String()

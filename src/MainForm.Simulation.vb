@@ -214,12 +214,12 @@ Partial Public Class MainForm
     Private Sub stopSimulate()
         stopSimulateTimer()
 
-        If SimulationControlPanel.playButtonState = playButtonStates.SIMULATE_PLAY Then
+        If SimulationControlPanel.playButtonState = Def.PLAYBUTTON_STATE.STOP_ Then
             SimulationControlPanel.changePlayButtonImage()
             SimulationControlPanel.changeFastPlayButtonEnabled(True)
         End If
 
-        If SimulationControlPanel.fastPlayButtonState = fastPlayButtonStates.SIMULATE_FAST_PLAY Then
+        If SimulationControlPanel.fastPlayButtonState = Def.PLAYBUTTON_STATE.STOP_ Then
             SimulationControlPanel.changeFastPlayButtonImage()
             SimulationControlPanel.changePlayButtonEnabled(True)
         End If
@@ -235,7 +235,7 @@ Partial Public Class MainForm
         switchSimulateControl(True)
         updateColorObjectFadeParameter(False)
         If flag Then
-            SimulationControlPanel.changePlayButtonImage(0)
+            SimulationControlPanel.changePlayButtonImage(Def.PLAYBUTTON_STATE.PLAY)
         End If
         firstFadeColor = Color.Black
         refreshView()
@@ -353,12 +353,12 @@ Partial Public Class MainForm
             okDialog.ShowDialog()
             Exit Sub
         End If
-        transMode = transModeStates.TRANS_TYPE_SEND
+        transMode = Def.TRANS_MODE.SEND
         transStep = transStepStates.TRANS_STEP_BEFORE_START
         communicateSubStep = 0
         ' Counts the objects still to be sent while the background transfer runs.
         sendRest = colorObjectList.Count
-        readBulkMode = bulkModeStates.BULK_MODE_OTHER
+        readBulkMode = Def.READ_BULK_MODE.STEP_DATA
 
         backgroundWorker.RunWorkerAsync()
         openCommunicationWindow()
@@ -381,9 +381,9 @@ Partial Public Class MainForm
         SimpleColorObjectPropertyControl.clearObjectProperty()
 
         updateViewObjectRectList()
-        transMode = transModeStates.TRANS_TYPE_RECIVE
+        transMode = Def.TRANS_MODE.RECV
         transStep = transStepStates.TRANS_STEP_BEFORE_START
-        readBulkMode = bulkModeStates.BULK_MODE_OTHER
+        readBulkMode = Def.READ_BULK_MODE.STEP_DATA
 
         backgroundWorker.RunWorkerAsync()
         openCommunicationWindow()

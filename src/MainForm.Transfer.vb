@@ -20,10 +20,10 @@ Partial Public Class MainForm
         farmVersionNum = 0
         Do While fContinueLoop
             Select Case transMode
-                Case 1
+                Case Def.TRANS_MODE.SEND
                     Select Case transStep
                         Case 0
-                            readBulkMode = 1
+                            readBulkMode = Def.READ_BULK_MODE.GET_VERSION
                             farmVersion = ""
                             fShowVersionWindow = False
                             ReDim gbytRead_Buff(10)
@@ -37,7 +37,7 @@ Partial Public Class MainForm
                                 ' "1.2.0" becomes 120. The version string needs at least three
                                 ' parts. The later 103 checks compare against this joined number.
                                 farmVersionNum = Integer.Parse(versionNumAry(0) & versionNumAry(1) & versionNumAry(2))
-                                readBulkMode = 0
+                                readBulkMode = Def.READ_BULK_MODE.STEP_DATA
                                 transStep += 1
                             End If
                         Case 2
@@ -175,11 +175,11 @@ Partial Public Class MainForm
                             fContinueLoop = False
                     End Select
 
-                Case 0
+                Case Def.TRANS_MODE.RECV
 
                     Select Case transStep
                         Case 0 ' バージョン取得要求
-                            readBulkMode = 1
+                            readBulkMode = Def.READ_BULK_MODE.GET_VERSION
                             farmVersion = ""
                             fShowVersionWindow = False
                             ReDim gbytRead_Buff(10)
@@ -198,7 +198,7 @@ Partial Public Class MainForm
                             End If
                             Dim versionNumAry() As String = farmVersion.Split(".")
                             farmVersionNum = Integer.Parse(versionNumAry(0) & versionNumAry(1) & versionNumAry(2))
-                            readBulkMode = 0
+                            readBulkMode = Def.READ_BULK_MODE.STEP_DATA
                             transStep += 1
                         Case 2
                             myWinUsbDevice.Do_Control_VendorRequest(&H52, &H0, &H0, &H0)
@@ -543,7 +543,7 @@ Partial Public Class MainForm
         circleTimeTemp = timePatternTable(idx)
 
         ' オプションダイアログの表示(オブジェクトID指定の無い場合)
-        Dim optionMode As Integer = 0
+        Dim optionMode As Integer = Def.CHANGE_TIME_PATTERN_OPTION.NOW_TIME
         Dim objectSTime As Integer = 0
         Dim objectETime As Integer = 0
         Dim newSTime As Integer
@@ -580,7 +580,7 @@ Partial Public Class MainForm
             graphScrollBar.Maximum = (timeline_end - circleTime) / (circleTime / 4)
 
             Select Case optionMode
-                Case 1
+                Case Def.CHANGE_TIME_PATTERN_OPTION.OBJ_START
                     newSTime = objectSTime / (circleTime / 4)
                     ' Assigning the Double quotient to an Integer rounds it rather than
                     ' truncating. This step pulls the value back down when it rounded up. With
@@ -591,16 +591,16 @@ Partial Public Class MainForm
                     End If
                     graphScrollBar.Value = Math.Min(graphScrollBar.Maximum, newSTime)
 
-                Case 2
+                Case Def.CHANGE_TIME_PATTERN_OPTION.OBJ_END
                     newSTime = objectETime / (circleTime / 4)
                     If newSTime * (circleTime / 4) > objectETime Then
                         newSTime -= 1
                     End If
                     graphScrollBar.Value = Math.Min(graphScrollBar.Maximum, newSTime)
 
-                ' Mode 0 keeps the current circle start. Mode 1 aligns to the object's start and
-                ' mode 2 to its end.
-                Case 0
+                ' NOW_TIME keeps the current circle start. OBJ_START aligns to the object's start and
+                ' OBJ_END to its end.
+                Case Def.CHANGE_TIME_PATTERN_OPTION.NOW_TIME
                     newSTime = startTime / (circleTime / 4)
                     graphScrollBar.Value = Math.Min(graphScrollBar.Maximum, newSTime)
             End Select

@@ -65,8 +65,8 @@ Partial Public Class MainForm
             If equal_flag = True Then
                 viewObjectIndexList.Add(loop_i)
                 viewObjectPieParamList.Add(pie)
-                ' Type 0 marks a plain object and type 1 a loop repetition.
-                viewObjectTypeList.Add(0)
+                ' BASE marks a plain object and DUMMY a loop repetition.
+                viewObjectTypeList.Add(Def.VIEW_OBJECT_TYPE.BASE)
             End If
 
             For start_i = 0 To colorLoopList.Count - 1
@@ -210,7 +210,7 @@ Partial Public Class MainForm
                             viewObjectEndList.Add(startEventtime)
 
                             viewObjectPieParamList.Add(New PieParam(topPosition / ms_width, circle_margin / ms_width))
-                            viewObjectTypeList.Add(1)
+                            viewObjectTypeList.Add(Def.VIEW_OBJECT_TYPE.DUMMY)
                         End If
 
                         preColor = colorObjectList(position_i + DrawingLoopCount).BaseColor
@@ -315,7 +315,7 @@ Partial Public Class MainForm
         ' 1 is normal speed; the fast button uses 2.
         simulateMagnification = 1
 
-        If Me.SimulationControlPanel.playButtonState = 0 Then
+        If Me.SimulationControlPanel.playButtonState = Def.PLAYBUTTON_STATE.PLAY Then
             ' Starting clears the selection (-1).
             selectObjectId = -1
             setSimulateStartStatus(True)
@@ -336,7 +336,7 @@ Partial Public Class MainForm
 
         simulateMagnification = 2
 
-        If Me.SimulationControlPanel.fastPlayButtonState = 0 Then
+        If Me.SimulationControlPanel.fastPlayButtonState = Def.PLAYBUTTON_STATE.PLAY Then
             selectObjectId = -1
             setSimulateStartStatus(True)
         Else

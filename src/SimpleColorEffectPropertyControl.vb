@@ -105,9 +105,9 @@ Public Class SimpleColorEffectPropertyControl
         Select Case selectRow
             ' Colour channels accept digits only, while time rows also accept ':' and '.'.
             Case Cells.BASE_COLOR_R, Cells.BASE_COLOR_G, Cells.BASE_COLOR_B
-                inputMode = 1	' 数字のみの入力モード
+                inputMode = Def.PROPERTY_INPUT_MODE.INT_NUM	' 数字のみの入力モード
             Case Else
-                inputMode = 0	' 全てのキーが入力できる入力モード
+                inputMode = Def.PROPERTY_INPUT_MODE.TIME_CODE	' 全てのキーが入力できる入力モード
         End Select
     End Sub
 
@@ -249,7 +249,7 @@ Public Class SimpleColorEffectPropertyControl
 					errFlg = True
 				Else
 					' 入力タイプに応じた処理判断
-					If inputMode = 0 Then
+					If inputMode = Def.PROPERTY_INPUT_MODE.TIME_CODE Then
 
 						' タイムコード編集
                         strTime = Common.analyzeStringToTimeCode(strCheck)
@@ -338,7 +338,7 @@ Public Class SimpleColorEffectPropertyControl
                             End If
                         End If
 
-					ElseIf inputMode = 1 Then
+					ElseIf inputMode = Def.PROPERTY_INPUT_MODE.INT_NUM Then
 						' Colour rows are checked for the 0 to 255 range only after commit,
 						' further down.
 						errFlg = False							' なにもしない
@@ -348,7 +348,7 @@ Public Class SimpleColorEffectPropertyControl
 				' A restored time is shown in "H:m:s:x" form, the same as the other time rows.
 				If errFlg Then
 					' 数値フォーマットが間違っていれは前回の入力値を設定する
-                    DataGridView.Rows(selectRow).Cells(selectColumn).Value = If(inputMode = 1, PreviewValue, Common.timeCodeIntegerToString(Common.timeCodeStringToInteger(PreviewValue), "H:m:s:x"))
+                    DataGridView.Rows(selectRow).Cells(selectColumn).Value = If(inputMode = Def.PROPERTY_INPUT_MODE.INT_NUM, PreviewValue, Common.timeCodeIntegerToString(Common.timeCodeStringToInteger(PreviewValue), "H:m:s:x"))
                     DataGridView.UpdateCellValue(selectColumn, selectRow)
                     Return
                 Else
@@ -518,13 +518,13 @@ Public Class SimpleColorEffectPropertyControl
     ''' </summary>
     Private Sub DataGridViewTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Select Case inputMode
-            Case 0
+            Case Def.PROPERTY_INPUT_MODE.TIME_CODE
                 ' 入力されたキーは半角数字かどうかを調べる
                 If (e.KeyChar < "0"c Or e.KeyChar > "9"c) And e.KeyChar <> vbBack And e.KeyChar <> ":"c And e.KeyChar <> "."c Then
                     ' 許可されていないキーの入力をキャンセルする
                     e.Handled = True
                 End If
-            Case 1
+            Case Def.PROPERTY_INPUT_MODE.INT_NUM
                 ' 入力されたキーは半角数字かどうかを調べる
                 If (e.KeyChar < "0"c Or e.KeyChar > "9"c) And e.KeyChar <> vbBack Then
                     ' 許可されていないキーの入力をキャンセルする

@@ -8,8 +8,8 @@ Public Class SimulationControlPanel
 
     Public Sub New()
         InitializeComponent()
-        ' fastPlayButtonState keeps its default of 0, so both buttons start in the stopped state.
-        playButtonState = 0
+        ' fastPlayButtonState keeps its default of 0, PLAY, so both buttons start in the stopped state.
+        playButtonState = Def.PLAYBUTTON_STATE.PLAY
         playMagnification = 1
         ' This font draws the A/B captions in the paint handlers below.
         Me.ft = New Font("MS UI Gothic", 9)
@@ -34,7 +34,7 @@ Public Class SimulationControlPanel
 
     ''' <summary>
     ''' The event is raised before the image toggle, so handlers calling getPlayButtonState still
-    ''' see the old state: 0 means playback is about to start, 1 means it is about to stop. Fast
+    ''' see the old state: PLAY means playback is about to start, STOP_ means it is about to stop. Fast
     ''' play is then enabled only when the toggle has left this button stopped.
     ''' </summary>
     Private Sub playButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles playButton.Click
@@ -46,7 +46,7 @@ Public Class SimulationControlPanel
         changePlayButtonImage()
 
         'fastPlayButtonの有効無効の切り替え
-        changeFastPlayButtonEnabled((Me.playButtonState = 0))
+        changeFastPlayButtonEnabled((Me.playButtonState = Def.PLAYBUTTON_STATE.PLAY))
 
     End Sub
 
@@ -63,7 +63,7 @@ Public Class SimulationControlPanel
         changeFastPlayButtonImage()
 
         'playButtonの有効無効の切り替え
-        changePlayButtonEnabled((fastPlayButtonState = 0))
+        changePlayButtonEnabled((fastPlayButtonState = Def.PLAYBUTTON_STATE.PLAY))
 
 
     End Sub
@@ -101,21 +101,21 @@ Public Class SimulationControlPanel
     ''' </summary>
     Public Sub changePlayButtonImage()
 
-        ' State 0 means stopped, with the play image showing. Image.FromFile throws if the file is
+        ' PLAY means stopped, with the play image showing. Image.FromFile throws if the file is
         ' missing beside the executable, and the state assignment after it is then skipped, so the
         ' state changes only when the image loads.
         Dim oldImage As Image = Me.playButton.Image
-        If (Me.playButtonState = 0) Then
+        If (Me.playButtonState = Def.PLAYBUTTON_STATE.PLAY) Then
 
             '現在停止状態のため再生状態へ移行
             Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
-            Me.playButtonState = 1
+            Me.playButtonState = Def.PLAYBUTTON_STATE.STOP_
 
         Else
 
             '再生中のため停止状態へ移行
             Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "play.jpg"))
-            Me.playButtonState = 0
+            Me.playButtonState = Def.PLAYBUTTON_STATE.PLAY
 
         End If
         ' The image it replaces is released, with the file it was read from.
@@ -125,21 +125,21 @@ Public Class SimulationControlPanel
 
 
     ''' <summary>
-    ''' Sets the image from an explicit state instead of toggling. Any nonzero value is treated as
-    ''' playing and stored as 1.
+    ''' Sets the image from an explicit state instead of toggling. Any value but PLAY is treated as
+    ''' playing and stored as STOP_.
     ''' </summary>
     Public Sub changePlayButtonImage(ByVal state As Integer)
 
         Dim oldImage As Image = Me.playButton.Image
-        If (state = 0) Then
+        If (state = Def.PLAYBUTTON_STATE.PLAY) Then
 
             Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "play.jpg"))
-            Me.playButtonState = 0
+            Me.playButtonState = Def.PLAYBUTTON_STATE.PLAY
 
         Else
 
             Me.playButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
-            Me.playButtonState = 1
+            Me.playButtonState = Def.PLAYBUTTON_STATE.STOP_
 
         End If
         If oldImage IsNot Nothing Then oldImage.Dispose()
@@ -154,17 +154,17 @@ Public Class SimulationControlPanel
     Public Sub changeFastPlayButtonImage()
 
         Dim oldImage As Image = Me.fastPlayButton.Image
-        If (Me.fastPlayButtonState = 0) Then
+        If (Me.fastPlayButtonState = Def.PLAYBUTTON_STATE.PLAY) Then
 
             '現在停止状態のため再生状態へ移行
             Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
-            Me.fastPlayButtonState = 1
+            Me.fastPlayButtonState = Def.PLAYBUTTON_STATE.STOP_
 
         Else
 
             '再生中のため停止状態へ移行
             Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "fastplay.jpg"))
-            Me.fastPlayButtonState = 0
+            Me.fastPlayButtonState = Def.PLAYBUTTON_STATE.PLAY
 
         End If
         If oldImage IsNot Nothing Then oldImage.Dispose()
@@ -172,20 +172,20 @@ Public Class SimulationControlPanel
     End Sub
 
     ''' <summary>
-    ''' Any nonzero state is stored as 1, showing the stop image.
+    ''' Any state but PLAY is stored as STOP_, showing the stop image.
     ''' </summary>
     Public Sub changeFastPlayButtonImage(ByVal state As Integer)
 
         Dim oldImage As Image = Me.fastPlayButton.Image
-        If (state = 0) Then
+        If (state = Def.PLAYBUTTON_STATE.PLAY) Then
 
             Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "fastplay.jpg"))
-            Me.fastPlayButtonState = 0
+            Me.fastPlayButtonState = Def.PLAYBUTTON_STATE.PLAY
 
         Else
 
             Me.fastPlayButton.Image = Image.FromFile(IO.Path.Combine(Common.getAppExePath, "stop.jpg"))
-            Me.fastPlayButtonState = 1
+            Me.fastPlayButtonState = Def.PLAYBUTTON_STATE.STOP_
 
         End If
         If oldImage IsNot Nothing Then oldImage.Dispose()
@@ -216,7 +216,7 @@ Public Class SimulationControlPanel
     ''' <returns>playButtonの状態</returns>
     Public Function getPlayButtonState() As Integer
 
-        ' 0 means stopped, 1 means playing.
+        ' PLAY means stopped, STOP_ means playing.
         Return playButtonState
 
     End Function

@@ -12,16 +12,16 @@ Public Class TimePatternOptionWindow
     '選択されているラジオボタンを返す
     Public Function getOptionMode() As Integer
 
-        ' Start time returns 1 and end time returns 2; the current reference, or no checked
-        ' button, falls through to 0.
+        ' Start time returns OBJ_START and end time OBJ_END; the current reference, or no checked
+        ' button, falls through to NOW_TIME.
         If optionRadioButton_0.Checked = True Then
-            Return 1
+            Return Def.CHANGE_TIME_PATTERN_OPTION.OBJ_START
         End If
 
         If optionRadioButton_1.Checked = True Then
-            Return 2
+            Return Def.CHANGE_TIME_PATTERN_OPTION.OBJ_END
         End If
 
-        Return 0
+        Return Def.CHANGE_TIME_PATTERN_OPTION.NOW_TIME
     End Function
 End Class
