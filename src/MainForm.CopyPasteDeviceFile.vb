@@ -148,8 +148,8 @@ Partial Public Class MainForm
         ' A single object keeps its own length and is placed at the current timeline position plus
         ' the circle start time.
         If (copyColorObjectList.Count = 1) Then                                    '1個のデータの場合は位置を選択可能
-            ' 400 is the placement limit used by every paste path.
-            If (colorObjectList.Count + 1 > 400) Then
+            ' OBJECT_MAX is the placement limit used by every paste path.
+            If (colorObjectList.Count + 1 > Def.OBJECT_MAX) Then
                 okDialog.setParameter("", "オブジェクト配置数が最大な為、貼り付けを実行する事が出来ません。")
                 okDialog.ShowDialog()
                 Return
@@ -172,7 +172,7 @@ Partial Public Class MainForm
             End If
 
         Else                                                          '複数の場合は貼り付け後のオブジェクト配置数の上限を確認する
-            If (colorObjectList.Count + copyColorObjectList.Count > 400) Then
+            If (colorObjectList.Count + copyColorObjectList.Count > Def.OBJECT_MAX) Then
                 okDialog.setParameter("", "オブジェクト配置数が最大な為、貼り付けを実行する事が出来ません。")
                 okDialog.ShowDialog()
                 Return
@@ -222,7 +222,7 @@ Partial Public Class MainForm
 
     Private Sub graphAreaPanelContextMenuStrip_ReversePaste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles graphAreaPanelContextMenuStrip_ReversePaste.Click
 
-        If (colorObjectList.Count + copyColorObjectList.Count > 400) Then
+        If (colorObjectList.Count + copyColorObjectList.Count > Def.OBJECT_MAX) Then
             okDialog.setParameter("", "オブジェクト配置数が最大な為、貼り付けを実行する事が出来ません。")
             okDialog.ShowDialog()
             Return
@@ -413,7 +413,7 @@ Partial Public Class MainForm
                     farmVersion = farmVersion & "(" & Chr(gbytRead_Buff(3)) & ")"
                 End If
                 versionWindow.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
-                versionWindow.setVersionText("2.0.7", farmVersion)
+                versionWindow.setVersionText(Def.APP_VERSION, farmVersion)
                 versionWindow.ShowDialog()
             End If
         End If
@@ -422,7 +422,7 @@ Partial Public Class MainForm
     Protected Overrides Sub WndProc(ByRef m As Message)
         Try
 
-            If m.Msg = &H219 Then ' WM_DEVICECHANGE
+            If m.Msg = DeviceManagement.WM_DEVICECHANGE Then
                 OnDeviceChange(m)
             End If
 
@@ -440,7 +440,7 @@ Partial Public Class MainForm
 
         Try
 
-            If (m.WParam.ToInt32 = &H8004) Then ' DBT_DEVICEREMOVECOMPLETE
+            If (m.WParam.ToInt32 = DeviceManagement.DBT_DEVICEREMOVECOMPLETE) Then
 
                 ' Only removal of the device at myDevicePathName clears the flag; the timer then
                 ' searches again on its next tick.
@@ -475,7 +475,7 @@ Partial Public Class MainForm
             sendData(7) = &H0
             sendData(8) = &H0
             sendData(9) = &H0
-            myWinUsbDevice.SendViaBulkTransfer(sendData, 10)
+            myWinUsbDevice.SendViaBulkTransfer(sendData, Def.TRANS_SIMULATE_SIZE)
         End If
     End Sub
     Private Sub setColorSimurateMode()
@@ -508,9 +508,9 @@ Partial Public Class MainForm
         ' object count, each object's bytes, the R, G and B offset bytes, an Int32 loop count,
         ' then for each loop an Int32 length and that many Int32 values. BitConverter uses machine
         ' byte order.
-        buffer = System.Text.Encoding.UTF8.GetBytes("PR2".ToCharArray)
+        buffer = System.Text.Encoding.UTF8.GetBytes(Def.PRJ_DATA_HEADER_SECOND.ToCharArray)
         binaryWriter.Write(buffer)
-        buffer = System.Text.Encoding.UTF8.GetBytes("100".ToCharArray)
+        buffer = System.Text.Encoding.UTF8.GetBytes(Def.PROJECT_VERSION.ToCharArray)
         binaryWriter.Write(buffer)
 
         buffer = BitConverter.GetBytes(colorObjectList.Count)
@@ -545,10 +545,10 @@ Partial Public Class MainForm
     ''' </summary>
     Private Function analyzeProjectData(ByVal buffer As Byte()) As Boolean
         Dim position As Integer = 0
-        Dim str As String = System.Text.Encoding.UTF8.GetString(buffer, position, "PRJ".Length)
-        position += "PRJ".Length
+        Dim str As String = System.Text.Encoding.UTF8.GetString(buffer, position, Def.PRJ_DATA_HEADER.Length)
+        position += Def.PRJ_DATA_HEADER.Length
 
-        If str <> "PRJ" And str <> "PR2" Then
+        If str <> Def.PRJ_DATA_HEADER And str <> Def.PRJ_DATA_HEADER_SECOND Then
             okDialog.setParameter("エラー", "このデータはプロジェクトデータではありません。")
             okDialog.ShowDialog()
             Return False
@@ -556,13 +556,13 @@ Partial Public Class MainForm
 
         Dim firstColorOffset As Integer
         ' "PRJ" files carry no version text and no loop block.
-        If (str.Equals("PRJ")) Then
+        If (str.Equals(Def.PRJ_DATA_HEADER)) Then
             firstColorOffset = 0
         Else
             ' The three version characters are converted to Integer, so "100" becomes 100. A
             ' version of 100 or higher means the loop block follows the offsets.
-            firstColorOffset = System.Text.Encoding.UTF8.GetString(buffer, position, "100".Length)
-            position += "100".Length
+            firstColorOffset = System.Text.Encoding.UTF8.GetString(buffer, position, Def.PROJECT_VERSION.Length)
+            position += Def.PROJECT_VERSION.Length
         End If
 
         Dim dataSize As Integer = System.BitConverter.ToInt32(buffer.ToArray, position)
@@ -585,7 +585,7 @@ Partial Public Class MainForm
         colorOffsetPanel.Refresh()
         position += 3
 
-        If (firstColorOffset >= 100) Then
+        If (firstColorOffset >= Def.VERSION_LOOP) Then
             dataSize = System.BitConverter.ToInt32(buffer.ToArray, position)
             position += 4
             For index As Integer = 0 To dataSize - 1

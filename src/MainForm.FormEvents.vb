@@ -400,7 +400,7 @@ Partial Public Class MainForm
         Return True
     End Function
 
-    Private Sub clearByteBuffer(Optional ByVal bufferSize As Integer = 100)
+    Private Sub clearByteBuffer(Optional ByVal bufferSize As Integer = Def.BYTEBUFFER_DEFAULT)
         byteBuffer.clear(bufferSize - 1)
         System.GC.Collect()
         System.GC.WaitForPendingFinalizers()

@@ -10,8 +10,8 @@ Partial Public Class MainForm
     End Function
 
     Private Sub colorBox_MouseDown(sender As Object, e As MouseEventArgs) Handles colorBox.MouseDown
-        ' At most 400 objects may exist, so a grab is refused once the list holds 400.
-        If colorObjectList.Count + 1 > 400 Then
+        ' At most OBJECT_MAX objects may exist, so a grab is refused once the list holds that many.
+        If colorObjectList.Count + 1 > Def.OBJECT_MAX Then
             okDialog.setParameter("", "オブジェクト配置数が最大な為、新規で配置する事が出来ません。")
             okDialog.ShowDialog()
             Return
@@ -105,7 +105,7 @@ Partial Public Class MainForm
         Else
             ' With no device detected, the fixed version text and SYSTEM_VERSION_GET_FAILD are
             ' shown instead.
-            versionWindow.setVersionText("2.0.7", SYSTEM_VERSION_GET_FAILD)
+            versionWindow.setVersionText(Def.APP_VERSION, SYSTEM_VERSION_GET_FAILD)
             versionWindow.ShowDialog()
         End If
     End Sub

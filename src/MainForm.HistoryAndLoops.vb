@@ -20,8 +20,8 @@ Partial Public Class MainForm
         ' The full H:m:s:f format is used when time is 0 or less, when cutFlag is off, or when
         ' time is 36000 or more. Otherwise, 600 or more drops hours, and less than 600 drops hours
         ' and minutes.
-        If time > 0 And cutFlag = True AndAlso time < 36000 Then
-            If time >= 600 Then
+        If time > 0 And cutFlag = True AndAlso time < Def.ONE_HOUR Then
+            If time >= Def.ONE_HOUR \ 60 Then
                 TimecodeFormat = "m:s:f"
             Else
                 TimecodeFormat = "s:f"
@@ -468,9 +468,9 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub graphAreaPanelContextMenuStrip_ObjectLoop_Click(sender As Object, e As EventArgs) Handles graphAreaPanelContextMenuStrip_ObjectLoop.Click
-        ' No more than 15 loop groups can be created.
-        If colorLoopList.Count >= 15 Then
-            okDialog.setParameter("", "設定可能な最大数[" & 15 & "]を超えています。")
+        ' No more than LOOP_MAX loop groups can be created.
+        If colorLoopList.Count >= Def.LOOP_MAX Then
+            okDialog.setParameter("", "設定可能な最大数[" & Def.LOOP_MAX & "]を超えています。")
             okDialog.ShowDialog()
             Exit Sub
         End If

@@ -40,16 +40,16 @@ Partial Public Class MainForm
                 If curSimulateObj Is Nothing Then
                     fSimulateCurrentObject = False
                     fSimulatePatternStart = False
-                    ' 4095 marks that no nearby object was found. It stops this search from
+                    ' LOOP_NONE marks that no nearby object was found. It stops this search from
                     ' running on every tick until a real object is hit again and the index is
                     ' reset to -1.
-                    If simulateLoopIndex = -1 And Not simulateLoopIndex = 4095 Then
+                    If simulateLoopIndex = -1 And Not simulateLoopIndex = Def.LOOP_NONE Then
 
                         Dim nearIdx As Integer
                         nearIdx = getFasterNearObjectIndex(simulateTotalCounter)
 
                         If nearIdx = -1 Then
-                            simulateLoopIndex = 4095
+                            simulateLoopIndex = Def.LOOP_NONE
                         Else
                             simulateLoopBaseLastObject = colorObjectList(nearIdx)
                             simulateTotalLength = 0
@@ -64,7 +64,7 @@ Partial Public Class MainForm
                         End If
                     End If
                     simulateDummyObjFirstRun = False
-                    If simulateLoopIndex > -1 And Not simulateLoopIndex = 4095 Then
+                    If simulateLoopIndex > -1 And Not simulateLoopIndex = Def.LOOP_NONE Then
                         If simulateTotalCounter >= colorObjectList(colorLoopList(simulateLoopIndex)(colorLoopList(simulateLoopIndex).Count - 1)).EndTime Then
                             Dim thisRoundTime As Integer
                             Dim thisRoundCount As Integer

@@ -45,11 +45,11 @@ Partial Public Class MainForm
                             ' chunks are 400, 400 and 150, and only the last is flagged. With
                             ' exactly 400 or fewer remaining, a single final chunk is sent. With 0
                             ' remaining, an empty final transfer is sent.
-                            If sendRest <= 400 Then
+                            If sendRest <= Def.TRANS_ONESTEP_MAX Then
                                 sendColorAmount = sendRest
                                 fTransferLast = True
                             Else
-                                sendColorAmount = 400
+                                sendColorAmount = Def.TRANS_ONESTEP_MAX
                             End If
                             ' Value is the chunk's first list index plus one, and index is the
                             ' chunk's object count.
@@ -109,7 +109,7 @@ Partial Public Class MainForm
                                 myWinUsbDevice.Do_Control_VendorRequest(&H6F, (offsetG << 8) Or offsetR, (&H0 << 8) Or offsetB, &H0)
 
                                 ' Farm 1.03以降ならﾙｰﾌﾟ設定も送る
-                                If farmVersionNum >= 103 Then
+                                If farmVersionNum >= Def.LOOP_FARM_VER Then
                                     transStep += 1
                                 Else
                                     If colorLoopList.Count > 0 Then
@@ -123,7 +123,7 @@ Partial Public Class MainForm
                                 myWinUsbDevice.Do_Control_Read_Transfer(readData, &H2, &H0, &H0, CType(readData.Length, UInt16))
                             End If
                         Case 7
-                            myWinUsbDevice.Do_Control_VendorRequest(&H50, &H3C)
+                            myWinUsbDevice.Do_Control_VendorRequest(&H50, Def.LOOP_DAT_SIZE)
                             ReDim readData(5)
                             myWinUsbDevice.Do_Control_Read_Transfer(readData, &H2, &H0, &H0, CType(readData.Length, UInt16))
                             Threading.Thread.Sleep(30)
@@ -133,7 +133,7 @@ Partial Public Class MainForm
                                 ' All 60 bytes are preset to &HFF. Slots with no loop then read
                                 ' back as Int16 -1, which the receive path skips. The 60 bytes
                                 ' give 15 slots of 4 bytes each.
-                                For i As Integer = 0 To 59
+                                For i As Integer = 0 To Def.LOOP_DAT_SIZE - 1
                                     sendData(i) = &HFF
                                 Next
                                 pVal = 0
@@ -161,7 +161,7 @@ Partial Public Class MainForm
                                     Next
                                 Next
                                 ' Always sends all 60 bytes, including unused &HFF slots.
-                                myWinUsbDevice.SendViaBulkTransfer(sendData, &H3C)
+                                myWinUsbDevice.SendViaBulkTransfer(sendData, Def.LOOP_DAT_SIZE)
                                 transStep += 1
                             Else
                                 ReDim readData(5)
@@ -224,8 +224,8 @@ Partial Public Class MainForm
                                 ' parsing are skipped, and control jumps straight to the offset
                                 ' read at step 7.
                                 If colorCode <> 0 Then
-                                    ReDim gbytRead_Buff(sendColorAmount * 16)
-                                    ReadDataViaBulkTransfer(sendColorAmount * 16)
+                                    ReDim gbytRead_Buff(sendColorAmount * Def.TRANS_STEPDATA_SIZE)
+                                    ReadDataViaBulkTransfer(sendColorAmount * Def.TRANS_STEPDATA_SIZE)
                                     transStep += 1
                                 Else
                                     fSort = True
@@ -266,7 +266,7 @@ Partial Public Class MainForm
                             ' Setting the three controls fires their ValueChanged handlers, so
                             ' each one also calls sendColorSimurateData.
                             updateColorOffsetValue(readData(2), readData(3), readData(4))
-                            If farmVersionNum >= 103 Then
+                            If farmVersionNum >= Def.LOOP_FARM_VER Then
                                 transStep += 1
                             Else
                                 okDialog.setParameter("", "ファームバージョンが古い為、ループデータは受信できません。")
@@ -284,8 +284,8 @@ Partial Public Class MainForm
                             Threading.Thread.Sleep(1000)
                             transStep += 1
                         Case 11
-                            ReDim gbytRead_Buff(59)
-                            ReadDataViaBulkTransfer(60)
+                            ReDim gbytRead_Buff(Def.LOOP_DAT_SIZE - 1)
+                            ReadDataViaBulkTransfer(Def.LOOP_DAT_SIZE)
                             transStep += 1
                         Case 12
                             If fCommunicateRecived Then
@@ -293,7 +293,7 @@ Partial Public Class MainForm
                             End If
                         Case 13
                             pVal = 0
-                            For i As Integer = 0 To 14
+                            For i As Integer = 0 To Def.LOOP_MAX - 1
                                 ' The reply holds 15 pairs of little-endian Int16 start and end
                                 ' values in the 60 bytes read at step 11. A pair with -1 in either
                                 ' slot is an unused slot. Start 3 and end 6 become the list {3, 4,
@@ -505,13 +505,13 @@ Partial Public Class MainForm
         ' Atan2 works in screen coordinates, with y pointing down. Adding 360 to non-positive
         ' results and then shifting by -270 puts 0 at the top and increases clockwise. Above the
         ' centre gives 0, right gives 90, below gives 180, and left gives 270.
-        Return ConvAngle(strAngle / Math.PI * 180 + If(strAngle > 0, 0, 360), -270)
+        Return ConvAngle(strAngle / Math.PI * 180 + If(strAngle > 0, 0, 360), -Def.CONV_ANGLE)
     End Function
 
     Private Function getAngleOfDrawing(ByVal angle As Double) As Single
         ' Adding 270 turns a timeline angle (0 at the top) back into a GDI+ angle (0 at three
         ' o'clock, clockwise). Timeline 0 becomes 270, which is the top in GDI+.
-        Return ConvAngle(angle, 270)
+        Return ConvAngle(angle, Def.CONV_ANGLE)
     End Function
 
     Private Function ConvAngle(ByVal angle As Double, ByVal convNum As Double)

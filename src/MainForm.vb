@@ -251,7 +251,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' A VB array bound is the upper index, so this buffer holds 6401 bytes, indexes 0 to 6400.
     ''' </summary>
-    Public sendData(6400) As Byte
+    Public sendData(Def.TRANS_ONESTEP_MAX * Def.TRANS_STEPDATA_SIZE) As Byte
     Public readData() As Byte
     Public simulateTotalCounter As Integer
     Public simulateCounter As Integer
