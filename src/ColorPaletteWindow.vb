@@ -724,28 +724,28 @@ Public Class ColorPaletteWindow
     ''' SUBBAR_HEIGHT must be greater than 1.
     ''' </summary>
     Private Sub createRGBtable(ByVal color As Color)
-        Dim tmp As Double = 0
+        Dim value As Double = 0
         Dim add As Double
         Dim i As Integer
 
         add = color.R / (SUBBAR_HEIGHT - 1)
         For i = 0 To SUBBAR_HEIGHT - 1
-            tableRed(i) = CInt(tmp)
-            tmp += add
+            tableRed(i) = CInt(value)
+            value += add
         Next
 
-        tmp = 0
+        value = 0
         add = color.G / (SUBBAR_HEIGHT - 1)
         For i = 0 To SUBBAR_HEIGHT - 1
-            tableGreen(i) = CInt(tmp)
-            tmp += add
+            tableGreen(i) = CInt(value)
+            value += add
         Next
 
-        tmp = 0
+        value = 0
         add = color.B / (SUBBAR_HEIGHT - 1)
         For i = 0 To SUBBAR_HEIGHT - 1
-            tableBlue(i) = CInt(tmp)
-            tmp += add
+            tableBlue(i) = CInt(value)
+            value += add
         Next
 
     End Sub
@@ -760,9 +760,9 @@ Public Class ColorPaletteWindow
         Dim newB As Double = color.B
         Dim newG As Double = color.G
 
-        Dim tmp As Integer = 0
+        Dim maxValue As Integer = 0
 
-        Dim max As Integer = -1
+        Dim maxChannel As Integer = -1
         Dim coefficient As Double = 2.55
 
         Dim rate As Double = 0
@@ -776,23 +776,23 @@ Public Class ColorPaletteWindow
         Else
             '最大値を求める
             If color.R > color.G Then
-                tmp = color.R
-                max = 0
+                maxValue = color.R
+                maxChannel = 0
             Else
-                tmp = color.G
-                max = 1
+                maxValue = color.G
+                maxChannel = 1
             End If
 
-            If color.B > tmp Then
-                tmp = color.B
-                max = 2
+            If color.B > maxValue Then
+                maxValue = color.B
+                maxChannel = 2
             End If
 
             'レート求める
-            rate = tmp / coefficient
+            rate = maxValue / coefficient
 
             '最大値でない場合コレ\レートをして100を掛ける
-            If max = 0 Then 'R
+            If maxChannel = 0 Then 'R
                 newR = 255
                 If rate = 0 Then
                     newG = 0
@@ -811,7 +811,7 @@ Public Class ColorPaletteWindow
                         newB = 0
                     End If
                 End If
-            ElseIf max = 1 Then 'G
+            ElseIf maxChannel = 1 Then 'G
                 newG = 255
                 If rate = 0 Then
                     newR = 0
@@ -830,7 +830,7 @@ Public Class ColorPaletteWindow
                         newB = 0
                     End If
                 End If
-            ElseIf max = 2 Then 'B
+            ElseIf maxChannel = 2 Then 'B
                 newB = 255
                 If rate = 0 Then
                     newR = 0
@@ -1243,7 +1243,7 @@ Public Class ColorPaletteWindow
         Dim newB As Double = color.B
         Dim newG As Double = color.G
 
-        Dim tmp As Integer = 0
+        Dim maxValue As Integer = 0
 
         minsa = 999
 
@@ -1261,26 +1261,26 @@ Public Class ColorPaletteWindow
             '最大値を求める
             Dim maxTable As Integer()
             If color.R > color.G Then
-                tmp = color.R
+                maxValue = color.R
                 maxTable = tableRed
             Else
-                tmp = color.G
+                maxValue = color.G
                 maxTable = tableGreen
             End If
 
-            If color.B > tmp Then
-                tmp = color.B
+            If color.B > maxValue Then
+                maxValue = color.B
                 maxTable = tableBlue
             End If
 
             For loop1 = 0 To maxTable.Length - 1
-                If maxTable(loop1) = tmp Then
+                If maxTable(loop1) = maxValue Then
                     subBarPoint = SUBBAR_HEIGHT - 1 - loop1
                     updateSubUpDown()
                     Return
                 End If
 
-                If maxTable(loop1) > tmp Then
+                If maxTable(loop1) > maxValue Then
                     subBarPoint = SUBBAR_HEIGHT - 1 - (loop1 - 1)
                     If subBarPoint < 0 Then
                         subBarPoint = 0
@@ -1288,7 +1288,7 @@ Public Class ColorPaletteWindow
                     updateSubUpDown()
                     Return
                 End If
-                sa = Math.Max(maxTable(loop1), tmp) - Math.Min(maxTable(loop1), tmp)
+                sa = Math.Max(maxTable(loop1), maxValue) - Math.Min(maxTable(loop1), maxValue)
                 If sa < minsa Then minsa = sa
             Next
 

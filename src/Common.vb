@@ -195,18 +195,18 @@ Public Class Common
         ' 分割して先頭にコロンを挿入
         timestr = timestr.Replace(CChar("."), CChar(":"))
         Dim ptr As Integer
-        Dim day() As String = timestr.Split(CChar(":"))
-        For i As Integer = day.Count - 1 To 0 Step -1
-            If i <> day.Count - 1 Then
-                day(i) = day(i).PadLeft(2, CChar("0")) + "："
+        Dim pieces() As String = timestr.Split(CChar(":"))
+        For i As Integer = pieces.Count - 1 To 0 Step -1
+            If i <> pieces.Count - 1 Then
+                pieces(i) = pieces(i).PadLeft(2, CChar("0")) + "："
             End If
             ptr += 1
         Next
 
-        If Array.IndexOf(day, "00f") <> -1 Then
-            ReDim Preserve day(day.Count - 1 - 1)
+        If Array.IndexOf(pieces, "00f") <> -1 Then
+            ReDim Preserve pieces(pieces.Count - 1 - 1)
         End If
-        Return day
+        Return pieces
     End Function
     Public Shared Function getAngleOfDrawing(ByVal angle As Double) As Single
         Return ConvAngle(angle, Def.CONV_ANGLE)

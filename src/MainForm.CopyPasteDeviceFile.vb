@@ -26,18 +26,18 @@ Partial Public Class MainForm
     ''' element as pivot. Entries with a StartTime equal to the pivot stay to its right, so the
     ''' order among equal start times is not kept.
     ''' </summary>
-    Private Sub quickSort(ByVal start As Integer, ByVal fine As Integer)
-        If (fine <= start) Then
+    Private Sub quickSort(ByVal start As Integer, ByVal last As Integer)
+        If (last <= start) Then
             Return
         End If
 
         ' Elements are typed Object, so StartTime is read through late binding; each entry must
         ' expose StartTime or this throws at run time.
-        Dim narabebeString As Integer = colorObjectList(start).StartTime
+        Dim pivotTime As Integer = colorObjectList(start).StartTime
         Dim smalli As Integer = start
 
-        For index As Integer = start + 1 To fine
-            If (colorObjectList(index).StartTime < narabebeString) Then
+        For index As Integer = start + 1 To last
+            If (colorObjectList(index).StartTime < pivotTime) Then
                 smalli += 1
                 Swap(smalli, index)
             End If
@@ -45,7 +45,7 @@ Partial Public Class MainForm
 
         Swap(start, smalli)
         quickSort(start, smalli - 1)
-        quickSort(smalli + 1, fine)
+        quickSort(smalli + 1, last)
     End Sub
 
     Private Sub Swap(ByVal f As Integer, ByVal e As Integer)
@@ -554,14 +554,14 @@ Partial Public Class MainForm
             Return False
         End If
 
-        Dim firstColorOffset As Integer
+        Dim projectVersion As Integer
         ' "PRJ" files carry no version text and no loop block.
         If (str.Equals(Def.PRJ_DATA_HEADER)) Then
-            firstColorOffset = 0
+            projectVersion = 0
         Else
             ' The three version characters are converted to Integer, so "100" becomes 100. A
             ' version of 100 or higher means the loop block follows the offsets.
-            firstColorOffset = System.Text.Encoding.UTF8.GetString(buffer, position, Def.PROJECT_VERSION.Length)
+            projectVersion = System.Text.Encoding.UTF8.GetString(buffer, position, Def.PROJECT_VERSION.Length)
             position += Def.PROJECT_VERSION.Length
         End If
 
@@ -570,7 +570,7 @@ Partial Public Class MainForm
 
         fSort = True
 
-        Dim itemData, i As Integer
+        Dim loopLength, i As Integer
         For index As Integer = 0 To dataSize - 1
             Dim colorObj As Object = New SimpleColorObject
             ' readByte returns the position after the object, which chains the reads.
@@ -585,14 +585,14 @@ Partial Public Class MainForm
         colorOffsetPanel.Refresh()
         position += 3
 
-        If (firstColorOffset >= Def.VERSION_LOOP) Then
+        If (projectVersion >= Def.VERSION_LOOP) Then
             dataSize = System.BitConverter.ToInt32(buffer.ToArray, position)
             position += 4
             For index As Integer = 0 To dataSize - 1
                 colorLoopList.Add(New List(Of Integer))
-                itemData = System.BitConverter.ToInt32(buffer.ToArray, position)
+                loopLength = System.BitConverter.ToInt32(buffer.ToArray, position)
                 position += 4
-                For i = 0 To itemData - 1
+                For i = 0 To loopLength - 1
                     colorLoopList.Item(colorLoopList.Count - 1).Add(System.BitConverter.ToInt32(buffer.ToArray, position))
                     position += 4
                 Next i

@@ -11,10 +11,10 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub graphAreaPanel_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graphAreaPanel.MouseMove
         Dim li As Integer
-        Dim tmp_a As Integer
-        Dim tmp_b As Integer
-        Dim tmp_di As Integer
-        Dim tmp_edge As Integer
+        Dim newEdge As Integer
+        Dim oldEdge As Integer
+        Dim edgeOffset As Integer
+        Dim prevEdge As Integer
         Dim fRedraw As Boolean
 
 
@@ -180,15 +180,15 @@ Partial Public Class MainForm
                                 'ColorObjectが重なったので結合
 
 
-                                tmp_b = Me.colorObjectList(Me.grabObjectIdList(0)).StartTime
-                                tmp_a = LeftColorObject.EndTime
-                                tmp_di = 0
+                                oldEdge = Me.colorObjectList(Me.grabObjectIdList(0)).StartTime
+                                newEdge = LeftColorObject.EndTime
+                                edgeOffset = 0
                                 For li = 0 To Me.grabObjectIdList.Count - 1
                                     Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                     If li > 0 Then
-                                        tmp_di = Obj.StartTime - tmp_b
+                                        edgeOffset = Obj.StartTime - oldEdge
                                     End If
-                                    Obj.StartTime = tmp_a + tmp_di
+                                    Obj.StartTime = newEdge + edgeOffset
                                     Obj.EndTime = Obj.StartTime + Obj.Duration
                                     Obj = Nothing
                                 Next
@@ -198,15 +198,15 @@ Partial Public Class MainForm
                         Else
                             ' With no left neighbour, the same shift stops the block at time 0.
                             If Me.colorObjectList(Me.grabObjectIdList(0)).StartTime < 0 Then '左側をはみ出した時補正
-                                tmp_b = Me.colorObjectList(Me.grabObjectIdList(0)).StartTime
-                                tmp_a = 0
-                                tmp_di = 0
+                                oldEdge = Me.colorObjectList(Me.grabObjectIdList(0)).StartTime
+                                newEdge = 0
+                                edgeOffset = 0
                                 For li = 0 To Me.grabObjectIdList.Count - 1
                                     Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                     If li > 0 Then
-                                        tmp_di = Obj.StartTime - tmp_b
+                                        edgeOffset = Obj.StartTime - oldEdge
                                     End If
-                                    Obj.StartTime = tmp_a + tmp_di
+                                    Obj.StartTime = newEdge + edgeOffset
                                     Obj.EndTime = Obj.StartTime + Obj.Duration
                                     Obj = Nothing
                                 Next
@@ -220,31 +220,31 @@ Partial Public Class MainForm
                         If RightColorObject IsNot Nothing Then
                             If Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime > RightColorObject.StartTime Then
                                 'right
-                                tmp_b = Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime
-                                tmp_a = RightColorObject.StartTime
-                                tmp_di = 0
+                                oldEdge = Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime
+                                newEdge = RightColorObject.StartTime
+                                edgeOffset = 0
                                 For li = Me.grabObjectIdList.Count - 1 To 0 Step -1
                                     Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                     If li < Me.grabObjectIdList.Count - 1 Then
 
 
-                                        tmp_di = tmp_b - Obj.EndTime
+                                        edgeOffset = oldEdge - Obj.EndTime
                                     End If
-                                    Obj.EndTime = tmp_a - tmp_di
+                                    Obj.EndTime = newEdge - edgeOffset
                                     Obj.StartTime = Obj.EndTime - Obj.Duration
                                     Obj = Nothing
                                 Next
                             End If
                         ElseIf Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime > Me.timeline_len Then
-                            tmp_b = Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime
-                            tmp_a = timeline_len
-                            tmp_di = 0
+                            oldEdge = Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime
+                            newEdge = timeline_len
+                            edgeOffset = 0
                             For li = Me.grabObjectIdList.Count - 1 To 0 Step -1
                                 Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                 If li < Me.grabObjectIdList.Count - 1 Then
-                                    tmp_di = tmp_b - Obj.EndTime
+                                    edgeOffset = oldEdge - Obj.EndTime
                                 End If
-                                Obj.EndTime = tmp_a - tmp_di
+                                Obj.EndTime = newEdge - edgeOffset
                                 Obj.StartTime = Obj.EndTime - Obj.Duration
                                 Obj = Nothing
                             Next
@@ -269,11 +269,11 @@ Partial Public Class MainForm
                             If 0 <= Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime - Me.grabObjectsLength And Me.checkColorObjectTimeIntersects(Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime - Me.grabObjectsLength, Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime - Me.grabObjectsLength + grabObjectsLength, Me.grabObjectIdList.ToArray) = False Then
                                 ' Shares in grabObjectPercentageList are percentages of the block
                                 ' length. For example, a length of 2000 with 25% gives 500.
-                                Dim st As Double = grabObjectsLength / 100
-                                Dim ip As Integer = grabObjectPercentageList.Count - 1
-                                Dim totalft As Integer
+                                Dim onePercent As Double = grabObjectsLength / 100
+                                Dim shareIndex As Integer = grabObjectPercentageList.Count - 1
+                                Dim shareLength As Integer
                                 Dim fFadeInOK As Boolean = True
-                                Dim nowft As Integer
+                                Dim gapLength As Integer
 
                                 ' This is a dry run: nothing changes unless every checked share is
                                 ' at least 1 and longer than its cue's FadeInTime. Walking back from
@@ -281,25 +281,25 @@ Partial Public Class MainForm
                                 For li = Me.grabObjectIdList.Count - 1 To 0 Step -1
                                     Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                     If li < Me.grabObjectIdList.Count - 1 Then
-                                        ip -= 1
+                                        shareIndex -= 1
                                     End If
-                                    If Me.grabObjectPercentageList(ip) = 0 Then
+                                    If Me.grabObjectPercentageList(shareIndex) = 0 Then
 
-                                        ip -= 1
+                                        shareIndex -= 1
 
                                     Else
 
 
-                                        totalft = st * Me.grabObjectPercentageList(ip)
-                                        If totalft < 1 Then
+                                        shareLength = onePercent * Me.grabObjectPercentageList(shareIndex)
+                                        If shareLength < 1 Then
                                             fFadeInOK = False
                                         Else
-                                            If totalft <= Obj.FadeInTime Then
+                                            If shareLength <= Obj.FadeInTime Then
                                                 fFadeInOK = False
                                             End If
                                         End If
 
-                                        ip -= 1
+                                        shareIndex -= 1
                                     End If
                                     Obj = Nothing
                                 Next
@@ -309,19 +309,19 @@ Partial Public Class MainForm
                                     ' The list interleaves cue, gap, cue, and so on; the walk goes
                                     ' backward from the fixed right end. Each gap is rounded to an
                                     ' Integer before being subtracted.
-                                    ip = Me.grabObjectPercentageList.Count - 1
+                                    shareIndex = Me.grabObjectPercentageList.Count - 1
                                     For li = Me.grabObjectIdList.Count - 1 To 0 Step -1
                                         Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                         If li < Me.grabObjectIdList.Count - 1 Then
-                                            nowft = st * Me.grabObjectPercentageList(ip)
+                                            gapLength = onePercent * Me.grabObjectPercentageList(shareIndex)
 
-                                            Obj.EndTime = tmp_edge - nowft
-                                            ip -= 1
+                                            Obj.EndTime = prevEdge - gapLength
+                                            shareIndex -= 1
                                         End If
-                                        Obj.Duration = st * Me.grabObjectPercentageList(ip)
+                                        Obj.Duration = onePercent * Me.grabObjectPercentageList(shareIndex)
                                         Obj.StartTime = Obj.EndTime - Obj.Duration
-                                        tmp_edge = Obj.StartTime
-                                        ip -= 1
+                                        prevEdge = Obj.StartTime
+                                        shareIndex -= 1
                                         Obj = Nothing
                                     Next
                                 End If
@@ -337,55 +337,55 @@ Partial Public Class MainForm
                             ' Shift skips the overlap test, so later cues are pushed instead of
                             ' blocking.
                             If Me.colorObjectList(Me.grabObjectIdList(0)).StartTime + Me.grabObjectsLength < Me.timeline_len And (My.Computer.Keyboard.ShiftKeyDown Or Me.checkColorObjectTimeIntersects(Me.colorObjectList(Me.grabObjectIdList(0)).StartTime, Me.colorObjectList(Me.grabObjectIdList(0)).StartTime + Me.grabObjectsLength, Me.grabObjectIdList.ToArray) = False) Then
-                                Dim st As Double = grabObjectsLength / 100
+                                Dim onePercent As Double = grabObjectsLength / 100
 
-                                Dim ip As Integer = 0
-                                Dim totalft As Integer
+                                Dim shareIndex As Integer = 0
+                                Dim shareLength As Integer
                                 Dim fFadeInOK As Boolean = True
-                                Dim nowft As Integer
+                                Dim gapLength As Integer
 
 
                                 For li = 0 To Me.grabObjectIdList.Count - 1
                                     Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                     If li > 0 Then
-                                        ip += 1
+                                        shareIndex += 1
                                     End If
 
-                                    If Me.grabObjectPercentageList(ip) = 0 Then
-                                        ip += 1
+                                    If Me.grabObjectPercentageList(shareIndex) = 0 Then
+                                        shareIndex += 1
                                     Else
 
 
-                                        totalft = st * Me.grabObjectPercentageList(ip)
-                                        If totalft < 1 Then
+                                        shareLength = onePercent * Me.grabObjectPercentageList(shareIndex)
+                                        If shareLength < 1 Then
                                             fFadeInOK = False
                                         Else
-                                            If totalft <= Obj.FadeInTime Then
+                                            If shareLength <= Obj.FadeInTime Then
                                                 fFadeInOK = False
                                             End If
                                         End If
 
-                                        ip += 1
+                                        shareIndex += 1
                                     End If
                                     Obj = Nothing
 
                                 Next
                                 If fFadeInOK = True Then
-                                    ' The walk goes forward from the fixed start, so tmp_edge
+                                    ' The walk goes forward from the fixed start, so prevEdge
                                     ' holds the previous cue's end when each gap is added.
-                                    ip = 0
+                                    shareIndex = 0
                                     For li = 0 To Me.grabObjectIdList.Count - 1
                                         Dim Obj As Object = Me.colorObjectList(Me.grabObjectIdList(li))
                                         If li > 0 Then
-                                            nowft = st * Me.grabObjectPercentageList(ip)
-                                            Obj.StartTime = tmp_edge + nowft
-                                            ip += 1
+                                            gapLength = onePercent * Me.grabObjectPercentageList(shareIndex)
+                                            Obj.StartTime = prevEdge + gapLength
+                                            shareIndex += 1
                                         End If
-                                        Obj.Duration = st * Me.grabObjectPercentageList(ip)
+                                        Obj.Duration = onePercent * Me.grabObjectPercentageList(shareIndex)
                                         Obj.EndTime = Obj.StartTime + Obj.Duration
-                                        tmp_edge = Obj.EndTime
+                                        prevEdge = Obj.EndTime
                                         Obj = Nothing
-                                        ip += 1
+                                        shareIndex += 1
                                     Next
                                     ' Shift pushes every cue after the block by the delta only
                                     ' when the block grows; shrinking never pulls them back.

@@ -5,12 +5,12 @@ Partial Public Class MainForm
 
     Private Sub graphAreaPanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles graphAreaPanel.Paint
         Dim gr As Graphics = e.Graphics
-        Dim drawAngle, Angle As Single
+        Dim drawAngle, sweepAngle As Single
         Dim drawColor As Color
         Dim drawBrush As SolidBrush
         Dim viewOb, selectOb As Integer
         Dim basePen As Pen
-        Dim angleWidth As Single
+        Dim startAngle As Single
         Dim linePen As Pen
         Dim canvas As Rectangle
         Dim fadeRect As Rectangle
@@ -41,12 +41,12 @@ Partial Public Class MainForm
                 drawColor = drawLoopFadeColor
             End If
 
-            Dim tmp As Object = colorObjectList(viewObjectIndexList(i))
+            Dim colorObject As Object = colorObjectList(viewObjectIndexList(i))
             Dim barWidth As Integer = 20
 
             ' DUMMY objects are drawn 20 px inside the rim. On a 400 px canvas that is a 359 px
             ' pie starting at 20, so the outer band of the rim stays grey.
-            Using br As New SolidBrush(tmp.BaseColor)
+            Using br As New SolidBrush(colorObject.BaseColor)
                 If viewObjectTypeList(i) = Def.VIEW_OBJECT_TYPE.DUMMY Then
                     gr.FillPie(br, New Rectangle(canvas.X + barWidth, canvas.Y + barWidth, canvas.Width - barWidth * 2, canvas.Height - barWidth * 2), _
                                 Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
@@ -58,7 +58,7 @@ Partial Public Class MainForm
                 End If
             End Using
 
-            If tmp.FadeInTime > 0 Then
+            If colorObject.FadeInTime > 0 Then
                 Using br As New SolidBrush(drawColor)
                     gr.FillPie(br, fadeRect, _
                                Common.getAngleOfDrawing(viewObjectPieParamList(i).StartAngle), _
@@ -69,9 +69,9 @@ Partial Public Class MainForm
             ' This must follow the fade fill, because an object's fade band is painted in the
             ' previous object's base colour. Moving it up would paint each band in the object's
             ' own colour.
-            drawColor = tmp.BaseColor
+            drawColor = colorObject.BaseColor
 
-            tmp = Nothing
+            colorObject = Nothing
         Next
 
         '選択されているオブジェクトを描く
@@ -102,10 +102,10 @@ Partial Public Class MainForm
             viewOb = viewObjectIndexList.IndexOf(preSelectObjectId)
 
             If viewOb > -1 Then
-                Dim tmp As Object = colorObjectList(viewObjectIndexList(viewOb))
+                Dim colorObject As Object = colorObjectList(viewObjectIndexList(viewOb))
                 ' The hover outline uses the inverse of the object's colour, so it contrasts with
                 ' the object's own fill.
-                linePen = New Pen(Color.FromArgb(255 - tmp.BaseColor.R, 255 - tmp.BaseColor.G, 255 - tmp.BaseColor.B), 3)
+                linePen = New Pen(Color.FromArgb(255 - colorObject.BaseColor.R, 255 - colorObject.BaseColor.G, 255 - colorObject.BaseColor.B), 3)
                 gr.DrawPie(linePen, New Rectangle(canvas.X + 5, canvas.Y + 5, _
                                                   canvas.Width - 10, canvas.Height - 10), _
                                         getAngleOfDrawing(viewObjectPieParamList(viewOb).StartAngle), _
@@ -118,7 +118,7 @@ Partial Public Class MainForm
                                         viewObjectPieParamList(viewOb).AngleSize)
                 linePen.Dispose()
 
-                tmp = Nothing
+                colorObject = Nothing
             End If
         End If
 
@@ -134,17 +134,17 @@ Partial Public Class MainForm
             Dim startRange As Integer = viewObjectIndexList.IndexOf(rangeObjectList(0))
 
             If startRange > -1 Then
-                angleWidth = viewObjectPieParamList(startRange).StartAngle
+                startAngle = viewObjectPieParamList(startRange).StartAngle
             Else
-                angleWidth = 0
+                startAngle = 0
             End If
 
             Dim endRange As Integer = viewObjectIndexList.IndexOf(rangeObjectList(rangeObjectList.Count - 1))
 
             If endRange > -1 Then
-                Angle = viewObjectPieParamList(endRange).EndAngle - angleWidth
+                sweepAngle = viewObjectPieParamList(endRange).EndAngle - startAngle
             Else
-                Angle = 360.0F - angleWidth
+                sweepAngle = 360.0F - startAngle
             End If
 
             ' When neither end of the range lies on this circle, no outline is drawn.
@@ -152,13 +152,13 @@ Partial Public Class MainForm
                 linePen = New Pen(Brushes.Blue, 3)
                 gr.DrawPie(linePen, New Rectangle(canvas.X + 5, canvas.Y + 5, _
                                                    canvas.Width - 10, canvas.Height - 10), _
-                                        getAngleOfDrawing(angleWidth), Angle)
+                                        getAngleOfDrawing(startAngle), sweepAngle)
 
                 gr.DrawPie(linePen, New Rectangle((graphAreaPanel.Width >> 1) - graphAreaPanel.Width / 4 - 6, _
                                                   (graphAreaPanel.Height >> 1) - graphAreaPanel.Height / 4 - 6, _
                                                   (graphAreaPanel.Width >> 1) + 12, _
                                                   (graphAreaPanel.Height >> 1) + 12), _
-                                        getAngleOfDrawing(angleWidth), Angle)
+                                        getAngleOfDrawing(startAngle), sweepAngle)
                 linePen.Dispose()
             End If
         End If
@@ -179,22 +179,22 @@ Partial Public Class MainForm
                 If startr > getCircleStartTime() And startr < getCircleStartTime() + circleTime Then
                     ' Dividing the time offset from the circle start by ms_width gives degrees. An
                     ' offset of 1500 with ms_width 10 is 150°.
-                    angleWidth = (startr - getCircleStartTime()) / ms_width
+                    startAngle = (startr - getCircleStartTime()) / ms_width
                 Else
-                    angleWidth = 0
+                    startAngle = 0
                 End If
             End If
 
             If endr > getCircleStartTime() And endr < getCircleStartTime() + circleTime Then
-                Angle = (endr - getCircleStartTime()) / ms_width - angleWidth
+                sweepAngle = (endr - getCircleStartTime()) / ms_width - startAngle
             Else
-                Angle = 360 - angleWidth
+                sweepAngle = 360 - startAngle
             End If
 
             ' A span that lies wholly on another circle is not highlighted on this one.
             If r1.IntersectsWith(r2) Then
                 Using br As New SolidBrush(Color.FromArgb(48, Color.Blue))
-                    gr.FillPie(br, canvas, getAngleOfDrawing(angleWidth), Angle)
+                    gr.FillPie(br, canvas, getAngleOfDrawing(startAngle), sweepAngle)
                 End Using
             End If
         End If
@@ -213,13 +213,13 @@ Partial Public Class MainForm
 
 
         '目盛りを描く
-        Angle = 0.0F
+        startAngle = 0.0F
         ' Twenty-five 15° wedges give 375°, so the full circle is covered. These use raw GDI+
         ' angles, which is fine because the pattern is symmetric.
         For i = 0 To 24
             gr.DrawPie(Pens.Black, New Rectangle(0, 0, graphAreaPanel.Width - 1, graphAreaPanel.Height - 1), _
-                       Angle, 15)
-            Angle += 15
+                       startAngle, 15)
+            startAngle += 15
         Next
 
         basePen = New Pen(Color.Black, 5)

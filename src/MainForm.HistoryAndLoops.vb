@@ -120,16 +120,16 @@ Partial Public Class MainForm
         If fDragging Then
             ' The drag may run right to left, so the ends are ordered first. A value of -1 on
             ' either end means no range.
-            Dim startTime_ As Int32 = Math.Min(rangeStart, rangeEnd)
-            Dim endTime_ As Int32 = Math.Max(rangeStart, rangeEnd)
+            Dim startTime As Int32 = Math.Min(rangeStart, rangeEnd)
+            Dim endTime As Int32 = Math.Max(rangeStart, rangeEnd)
 
             grabObjectsLength = 0
 
-            If startTime_ > -1 And endTime_ > -1 Then
+            If startTime > -1 And endTime > -1 Then
                 ' The range spans y 0..10 and each object spans y 3..9, so only the time axis
                 ' decides containment. An object is picked only if it lies wholly inside the
                 ' range.
-                Dim r As New Rectangle(startTime_, 0, endTime_ - startTime_, 10)
+                Dim r As New Rectangle(startTime, 0, endTime - startTime, 10)
 
                 For i = 0 To colorObjectList.Count - 1
                     With colorObjectList(i)
@@ -427,17 +427,17 @@ Partial Public Class MainForm
     End Function
 
     Public Sub removeColorObject(index As Int32, fUpdate As Boolean)
-        Dim li As Int32, left As Int32, li2 As Int32, left2 As Int32, i As Int32
-        Dim fl As Object 'SimpleColorObject
-        fl = colorObjectList(index)
+        Dim li As Int32, memberIdx As Int32, li2 As Int32, memberIdx2 As Int32, i As Int32
+        Dim removedObject As Object 'SimpleColorObject
+        removedObject = colorObjectList(index)
 
-        colorObjectList.Remove(fl)
+        colorObjectList.Remove(removedObject)
 
         ' Loop groups hold positions in colorObjectList, so any group that contains the removed
         ' position is dropped. This must run before the shift below. Otherwise a group holding
         ' index+1 would be renumbered to index and dropped by mistake.
         For li = colorLoopList.Count - 1 To 0 Step -1
-            For left = 0 To colorLoopList(li).Count - 1
+            For memberIdx = 0 To colorLoopList(li).Count - 1
                 If colorLoopList(li).IndexOf(index) > -1 Then
                     colorLoopList.RemoveAt(li)
                     Exit For
@@ -448,9 +448,9 @@ Partial Public Class MainForm
         ' Every position after the removed one moves down by one. Example: after removing 2, group
         ' {3, 4} becomes {2, 3}.
         For li2 = colorLoopList.Count - 1 To 0 Step -1
-            For left2 = 0 To colorLoopList(li2).Count - 1
-                If colorLoopList(li2)(left2) > index Then
-                    colorLoopList(li2)(left2) -= 1
+            For memberIdx2 = 0 To colorLoopList(li2).Count - 1
+                If colorLoopList(li2)(memberIdx2) > index Then
+                    colorLoopList(li2)(memberIdx2) -= 1
                 End If
             Next
         Next
@@ -510,31 +510,31 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub selectObjectLoop()
-        Dim fl As Boolean = True, fp As List(Of Int32) = New List(Of Int32)
-        Dim cw As Int32, cp As Int32, cl As Int32
+        Dim fNotLooped As Boolean = True, newLoop As List(Of Int32) = New List(Of Int32)
+        Dim loopIdx As Int32, memberIdx As Int32, cl As Int32
 
-        fp.Add(selectObjectId)
+        newLoop.Add(selectObjectId)
 
         ' An object may belong to at most one loop group. The new group is refused if any member
         ' is already in one.
-        For cw = 0 To colorLoopList.Count - 1
-            For cp = 0 To colorLoopList(cw).Count - 1
-                If fp.IndexOf(colorLoopList(cw)(cp)) > -1 Then
-                    fl = False
+        For loopIdx = 0 To colorLoopList.Count - 1
+            For memberIdx = 0 To colorLoopList(loopIdx).Count - 1
+                If newLoop.IndexOf(colorLoopList(loopIdx)(memberIdx)) > -1 Then
+                    fNotLooped = False
                     Exit For
                 End If
             Next
 
-            If fl = False Then
+            If fNotLooped = False Then
                 Exit For
             End If
         Next
 
-        If fl = True Then
+        If fNotLooped = True Then
             colorLoopList.Add(New List(Of Int32))
 
-            For cl = 0 To fp.Count - 1
-                colorLoopList(colorLoopList.Count - 1).Add(fp(cl))
+            For cl = 0 To newLoop.Count - 1
+                colorLoopList(colorLoopList.Count - 1).Add(newLoop(cl))
             Next
         Else
             okDialog.setParameter("", "すでにループ登録されているオブジェクトが含まれています。")
@@ -546,27 +546,27 @@ Partial Public Class MainForm
 
     Private Sub rangeObjectLoop()
         Dim startTime As Int32 = Math.Min(rangeStart, rangeEnd), endTime As Int32 = Math.Max(rangeStart, rangeEnd)
-        Dim fl As Boolean = True
-        Dim cw As Int32, cp As Int32
+        Dim fNotLooped As Boolean = True
+        Dim loopIdx As Int32, memberIdx As Int32
 
-        For cw = 0 To colorLoopList.Count - 1
-            For cp = 0 To colorLoopList(cw).Count - 1
-                If rangeObjectList.IndexOf(colorLoopList(cw)(cp)) > -1 Then
-                    fl = False
+        For loopIdx = 0 To colorLoopList.Count - 1
+            For memberIdx = 0 To colorLoopList(loopIdx).Count - 1
+                If rangeObjectList.IndexOf(colorLoopList(loopIdx)(memberIdx)) > -1 Then
+                    fNotLooped = False
                     Exit For
                 End If
             Next
 
-            If fl = False Then
+            If fNotLooped = False Then
                 Exit For
             End If
         Next
 
-        If fl = True Then
+        If fNotLooped = True Then
             colorLoopList.Add(New List(Of Int32))
 
-            For cw = 0 To rangeObjectList.Count - 1
-                colorLoopList(colorLoopList.Count - 1).Add(rangeObjectList(cw))
+            For loopIdx = 0 To rangeObjectList.Count - 1
+                colorLoopList(colorLoopList.Count - 1).Add(rangeObjectList(loopIdx))
             Next
         Else
             okDialog.setParameter("", "すでにループ登録されているオブジェクトが含まれています。")

@@ -262,10 +262,10 @@ Partial Public Class MainForm
         If fStart Then
             firstFadeColor = Color.Black
             If simulationTimer Is Nothing Then
-                Dim TCB As New Threading.TimerCallback(AddressOf simulateTick)
+                Dim callback As New Threading.TimerCallback(AddressOf simulateTick)
                 ' The first tick comes after 1 ms, then every 100 ms. The timer is created only if
                 ' none exists, so restarting never stacks timers.
-                simulationTimer = New Threading.Timer(TCB, Nothing, 1, 100)
+                simulationTimer = New Threading.Timer(callback, Nothing, 1, 100)
             End If
             isSimulate = True
             switchSimulateControl(False)
@@ -293,7 +293,7 @@ Partial Public Class MainForm
 
     Private Sub updateColorObjectFadeParameter(Optional ByVal fLoop As Boolean = False)
         Dim tmpColor As Color
-        Dim tmpFadeInTime As Integer
+        Dim tmpGapTime As Integer
         Dim tmpLoopIdx As Integer
         Dim tmpObj As Object
         tmpColor = firstFadeColor
@@ -315,17 +315,17 @@ Partial Public Class MainForm
                 ' be showing at this object's start. The gap is folded into the loop's first pass.
                 ' Example: a loop from 1000 to 1600 and a gap of 750 looks up the object at 1000 +
                 ' 150 = 1150.
-                tmpFadeInTime = tmpObj.StartTime - colorObjectList(i - 1).EndTime
-                Dim tmpOfst As Integer
-                tmpOfst = colorObjectList(colorLoopList(tmpLoopIdx)(colorLoopList(tmpLoopIdx).Count - 1)).EndTime - colorObjectList(colorLoopList(tmpLoopIdx)(0)).StartTime
+                tmpGapTime = tmpObj.StartTime - colorObjectList(i - 1).EndTime
+                Dim tmpLoopLength As Integer
+                tmpLoopLength = colorObjectList(colorLoopList(tmpLoopIdx)(colorLoopList(tmpLoopIdx).Count - 1)).EndTime - colorObjectList(colorLoopList(tmpLoopIdx)(0)).StartTime
 
                 Dim tmpSrcStart As Integer
-                tmpSrcStart = colorObjectList(colorLoopList(tmpLoopIdx)(0)).StartTime + (tmpFadeInTime Mod tmpOfst)
+                tmpSrcStart = colorObjectList(colorLoopList(tmpLoopIdx)(0)).StartTime + (tmpGapTime Mod tmpLoopLength)
 
-                Dim tmpResObjIdx As Object
-                tmpResObjIdx = getFasterNearObjectIndex(tmpSrcStart)
-                If tmpResObjIdx <> -1 Then
-                    tmpColor = colorObjectList(tmpResObjIdx).BaseColor
+                Dim tmpNearIdx As Object
+                tmpNearIdx = getFasterNearObjectIndex(tmpSrcStart)
+                If tmpNearIdx <> -1 Then
+                    tmpColor = colorObjectList(tmpNearIdx).BaseColor
                 End If
             End If
             tmpObj.FadeInColor = tmpColor

@@ -5,7 +5,7 @@ Partial Public Class MainForm
 
         Dim byteData() As Byte
 
-        Dim objectAmount As Integer
+        Dim loopFirstIndex As Integer
         Dim sendColorAmount As Integer
         Dim farmVersionNum As Integer
 
@@ -15,7 +15,7 @@ Partial Public Class MainForm
         Dim pVal As Integer = 0
 
         ' ★v1.0.3追加
-        Dim overTime As Integer = 0
+        Dim loopLastIndex As Integer = 0
 
         farmVersionNum = 0
         Do While fContinueLoop
@@ -142,19 +142,19 @@ Partial Public Class MainForm
                                     ' as its start and end. The receive path rebuilds every index
                                     ' between them, so a loop survives the round trip only as a
                                     ' contiguous range.
-                                    objectAmount = colorLoopList(i)(0)
-                                    overTime = colorLoopList(i)(colorLoopList(i).Count - 1)
+                                    loopFirstIndex = colorLoopList(i)(0)
+                                    loopLastIndex = colorLoopList(i)(colorLoopList(i).Count - 1)
 
                                     ' BitConverter uses machine byte order, which is little-endian
                                     ' on Windows x86 and x64. The first index and last entry must
                                     ' fit in an Int16.
-                                    byteData = CType(BitConverter.GetBytes(CType(objectAmount, Short)), Byte())
+                                    byteData = CType(BitConverter.GetBytes(CType(loopFirstIndex, Short)), Byte())
                                     For j As Integer = 0 To byteData.Count - 1
                                         sendData(pVal) = byteData(j)
                                         pVal += 1
                                     Next
 
-                                    byteData = CType(BitConverter.GetBytes(CType(overTime, Short)), Byte())
+                                    byteData = CType(BitConverter.GetBytes(CType(loopLastIndex, Short)), Byte())
                                     For j As Integer = 0 To byteData.Count - 1
                                         sendData(pVal) = byteData(j)
                                         pVal += 1
@@ -486,26 +486,26 @@ Partial Public Class MainForm
     Private Function getGraphAreaPanelMousePointDeglee(ByVal baseX As Integer, ByVal baseY As Integer)
 
         ' マウスポインターの相対座標（角）
-        Dim ptKado As New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height / 2)
+        Dim ptCenter As New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height / 2)
 
         ' マウスポインターの相対座標
         Dim mp As New Point
 
         ' 回転角度値
-        Dim strAngle As Double
+        Dim radian As Double
 
         Dim x As Integer = graphAreaPanel.Width / 2
 
         ' マウスポインターの相対座標を計算
         mp = New Point(baseX, baseY)
-        Dim x1 As Integer = mp.X - ptKado.X
-        Dim y1 As Integer = mp.Y - ptKado.Y
+        Dim x1 As Integer = mp.X - ptCenter.X
+        Dim y1 As Integer = mp.Y - ptCenter.Y
         ' 回転角度を計算
-        strAngle = Math.Atan2(y1, x1)
+        radian = Math.Atan2(y1, x1)
         ' Atan2 works in screen coordinates, with y pointing down. Adding 360 to non-positive
         ' results and then shifting by -270 puts 0 at the top and increases clockwise. Above the
         ' centre gives 0, right gives 90, below gives 180, and left gives 270.
-        Return ConvAngle(strAngle / Math.PI * 180 + If(strAngle > 0, 0, 360), -Def.CONV_ANGLE)
+        Return ConvAngle(radian / Math.PI * 180 + If(radian > 0, 0, 360), -Def.CONV_ANGLE)
     End Function
 
     Private Function getAngleOfDrawing(ByVal angle As Double) As Single

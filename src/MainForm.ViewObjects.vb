@@ -4,7 +4,7 @@ Partial Public Class MainForm
     'ダイアログボックス
 
     Public Sub updateViewObjectRectList()
-        Dim equal_flag As Boolean
+        Dim inView_flag As Boolean
         Dim loop_flag As Boolean
         Dim topPosition As Integer
         Dim loop_i As Integer
@@ -13,15 +13,15 @@ Partial Public Class MainForm
         Dim position_i As Integer
         Dim DrawingLoopCount As Integer
         Dim start_position As Integer
-        Dim length_position As Integer
+        Dim limit_position As Integer
         Dim pie As PieParam
-        Dim circle_margin As Integer
+        Dim endPosition As Integer
         Dim drawStartTime_sec As Integer
         Dim drawEndTime_sec As Integer
-        Dim timeDef As Integer
+        Dim timeGap As Integer
         Dim duration As Integer
-        Dim endEventtime As Integer
-        Dim startEventtime As Integer
+        Dim repeatStartTime As Integer
+        Dim repeatEndTime As Integer
         Dim preColor As Color
 
         '円の開始時間採用
@@ -40,29 +40,29 @@ Partial Public Class MainForm
         For loop_i = 0 To colorObjectList.Count - 1
 
             Dim colorObject = colorObjectList(loop_i)
-            equal_flag = False
+            inView_flag = False
             ' The four cases are: fully inside, overlapping the start, overlapping the end, and
             ' covering the whole window. Times become circle units by dividing by ms_width; 360 is
             ' the full circle. With ms_width 10 and drawStart 1000, an object at 1200..1500 gives
             ' 20..50.
             If colorObject.StartTime >= drawStartTime_sec And colorObject.EndTime <= drawEndTime_sec Then
-                equal_flag = True
+                inView_flag = True
                 pie = New PieParam((colorObject.StartTime - drawStartTime_sec) / ms_width, _
                               (colorObject.EndTime - drawStartTime_sec) / ms_width)
             ElseIf colorObject.StartTime <= drawStartTime_sec And colorObject.EndTime >= drawStartTime_sec And colorObject.EndTime <= drawEndTime_sec Then
-                equal_flag = True
+                inView_flag = True
                 pie = New PieParam(0, (colorObject.EndTime - drawStartTime_sec) / ms_width)
 
             ElseIf colorObject.StartTime >= drawStartTime_sec And colorObject.StartTime <= drawEndTime_sec And colorObject.EndTime >= drawEndTime_sec Then
-                equal_flag = True
+                inView_flag = True
                 pie = New PieParam((colorObject.StartTime - drawStartTime_sec) / ms_width, _
                               360)
             ElseIf colorObject.StartTime <= drawStartTime_sec And colorObject.EndTime >= drawEndTime_sec Then
-                equal_flag = True
+                inView_flag = True
                 pie = New PieParam(0, 360)
             End If
 
-            If equal_flag = True Then
+            If inView_flag = True Then
                 viewObjectIndexList.Add(loop_i)
                 viewObjectPieParamList.Add(pie)
                 ' BASE marks a plain object and DUMMY a loop repetition.
@@ -110,14 +110,14 @@ Partial Public Class MainForm
                     End If
                     '描画位置終了時間
                     If (loop_i < colorObjectList.Count - 1) Then
-                        length_position = colorObjectList(loop_i + 1).StartTime
+                        limit_position = colorObjectList(loop_i + 1).StartTime
                     Else
-                        length_position = Common.timeCodeStringToInteger("23:59:59:" & 9)
+                        limit_position = Common.timeCodeStringToInteger("23:59:59:" & 9)
 
                     End If
 
                     ' No room between start and limit, so nothing is drawn for this loop.
-                    If (start_position >= length_position) Then
+                    If (start_position >= limit_position) Then
                         Continue For
                     End If
 
@@ -139,64 +139,64 @@ Partial Public Class MainForm
                         count_i = count_i + 1
 
                         'True:表示対象
-                        equal_flag = True
+                        inView_flag = True
 
 
                         '前objectとの時間感覚間隔   
                         If preEndTime <> 0 Then
-                            timeDef = colorObjectList(position_i + DrawingLoopCount).StartTime - colorObjectList(position_i + DrawingLoopCount - 1).EndTime
+                            timeGap = colorObjectList(position_i + DrawingLoopCount).StartTime - colorObjectList(position_i + DrawingLoopCount - 1).EndTime
                         Else
-                            timeDef = 0
+                            timeGap = 0
                         End If
 
                         '表示時間もobjectより取得
                         duration = colorObjectList(position_i + DrawingLoopCount).Duration
                         '前とか求めないと編集されたときに位置がおかしくなる
 
-                        If start_position + nowEndTime + (duration + timeDef) >= length_position Then
-                            duration = length_position - (start_position + nowEndTime + timeDef)
+                        If start_position + nowEndTime + (duration + timeGap) >= limit_position Then
+                            duration = limit_position - (start_position + nowEndTime + timeGap)
                             If duration < 0 Then
                                 duration = 0
                             End If
                             loop_flag = False
                         End If
 
-                        ' Despite the names, endEventtime holds the start of this repetition and
-                        ' startEventtime its end, both shifted by timeline_start.
-                        endEventtime = start_position + nowEndTime + timeDef - timeline_start
-                        startEventtime = endEventtime + duration
+                        ' repeatStartTime holds the start of this repetition and repeatEndTime its
+                        ' end, both shifted by timeline_start.
+                        repeatStartTime = start_position + nowEndTime + timeGap - timeline_start
+                        repeatEndTime = repeatStartTime + duration
 
 
                         ' Repetitions ending before the window are skipped but the loop goes on.
                         ' Pieces that overlap the start are drawn from offset 0.
-                        If endEventtime < drawStartTime_sec Then
+                        If repeatStartTime < drawStartTime_sec Then
                             topPosition = 0
 
-                            If startEventtime < drawStartTime_sec Then
-                                equal_flag = False
-                            ElseIf startEventtime <= drawEndTime_sec Then
-                                circle_margin = startEventtime - drawStartTime_sec
+                            If repeatEndTime < drawStartTime_sec Then
+                                inView_flag = False
+                            ElseIf repeatEndTime <= drawEndTime_sec Then
+                                endPosition = repeatEndTime - drawStartTime_sec
                             Else
-                                circle_margin = 360 * ms_width
+                                endPosition = 360 * ms_width
                             End If
                         Else
-                            topPosition = endEventtime - drawStartTime_sec
+                            topPosition = repeatStartTime - drawStartTime_sec
 
-                            If endEventtime >= drawEndTime_sec And startEventtime >= drawEndTime_sec Then
-                                equal_flag = False
+                            If repeatStartTime >= drawEndTime_sec And repeatEndTime >= drawEndTime_sec Then
+                                inView_flag = False
                                 ' Exit For leaves the whole For start_i loop, not just the While,
                                 ' so once a repetition begins at or after the window end no later
                                 ' loop entry is examined for this object.
                                 Exit For
-                            ElseIf startEventtime < drawEndTime_sec Then
-                                circle_margin = startEventtime - drawStartTime_sec
+                            ElseIf repeatEndTime < drawEndTime_sec Then
+                                endPosition = repeatEndTime - drawStartTime_sec
                             Else
-                                circle_margin = 360 * ms_width
+                                endPosition = 360 * ms_width
                             End If
                         End If
 
                         '円の中に入るか?
-                        If equal_flag = True Then
+                        If inView_flag = True Then
 
                             If viewObjectRectList.Count = 0 Then
                                 ' Keeps the colour of the member processed before the first drawn
@@ -204,20 +204,20 @@ Partial Public Class MainForm
                                 ' the default Color value.
                                 drawLoopFadeColor = preColor
                             End If
-                            viewObjectRectList.Add(New Rectangle(topPosition, 0, circle_margin - topPosition, graphAreaPanel.Height))
+                            viewObjectRectList.Add(New Rectangle(topPosition, 0, endPosition - topPosition, graphAreaPanel.Height))
                             viewObjectIndexList.Add(position_i + DrawingLoopCount)
-                            viewObjectStartList.Add(endEventtime)
-                            viewObjectEndList.Add(startEventtime)
+                            viewObjectStartList.Add(repeatStartTime)
+                            viewObjectEndList.Add(repeatEndTime)
 
-                            viewObjectPieParamList.Add(New PieParam(topPosition / ms_width, circle_margin / ms_width))
+                            viewObjectPieParamList.Add(New PieParam(topPosition / ms_width, endPosition / ms_width))
                             viewObjectTypeList.Add(Def.VIEW_OBJECT_TYPE.DUMMY)
                         End If
 
                         preColor = colorObjectList(position_i + DrawingLoopCount).BaseColor
                         preEndTime = colorObjectList(position_i + DrawingLoopCount).EndTime
-                        nowEndTime = nowEndTime + (duration + timeDef)
+                        nowEndTime = nowEndTime + (duration + timeGap)
 
-                        If nowEndTime >= length_position Then
+                        If nowEndTime >= limit_position Then
                             Exit While
                         End If
 

@@ -9,9 +9,9 @@ Public Class PieParam
     ''' AngleSize is a plain difference with no wrap at 360, so StartAngle 350 and EndAngle 10
     ''' give -340.
     ''' </summary>
-    Public Sub New(ByVal sa As Single, ByVal a As Single)
-        Me.StartAngle = sa
-        Me.EndAngle = a
+    Public Sub New(ByVal _startAngle As Single, ByVal _endAngle As Single)
+        Me.StartAngle = _startAngle
+        Me.EndAngle = _endAngle
         Me.AngleSize = EndAngle - StartAngle
     End Sub
 End Class
@@ -160,17 +160,17 @@ Public Class SimpleColorObject
         Dim i As Integer
         Dim bData As New List(Of Byte)
 
-        Dim tmp As Byte() = BitConverter.GetBytes(Me.StartTime)
-        For i = 0 To tmp.Count - 1
-            bData.Add(tmp(i))
+        Dim bytes As Byte() = BitConverter.GetBytes(Me.StartTime)
+        For i = 0 To bytes.Count - 1
+            bData.Add(bytes(i))
         Next
-        tmp = BitConverter.GetBytes(Me.EndTime)
-        For i = 0 To tmp.Count - 1
-            bData.Add(tmp(i))
+        bytes = BitConverter.GetBytes(Me.EndTime)
+        For i = 0 To bytes.Count - 1
+            bData.Add(bytes(i))
         Next
-        tmp = BitConverter.GetBytes(Me.FadeInTime)
-        For i = 0 To tmp.Count - 1
-            bData.Add(tmp(i))
+        bytes = BitConverter.GetBytes(Me.FadeInTime)
+        For i = 0 To bytes.Count - 1
+            bData.Add(bytes(i))
         Next
         bData.Add(Me.BaseColor.R)
         bData.Add(Me.BaseColor.G)
