@@ -963,12 +963,9 @@ Public Class ColorPaletteWindow
         Dim g As Integer
         Dim b As Integer
 
-        Dim sbx As Double
         r = CInt(redUpDown.Value)
         g = CInt(greenUpDown.Value)
         b = CInt(blueUpDown.Value)
-
-        sbx = SUBBAR_HEIGHT / 255 'サブバー幅/最大値
 
 
         ' The value is recorded so an emptied box can be restored. This one buffer is shared by
@@ -1005,13 +1002,10 @@ Public Class ColorPaletteWindow
         Dim g As Integer
         Dim b As Integer
 
-        Dim sbx As Double
         r = CInt(redUpDown.Value)
         g = CInt(greenUpDown.Value)
         b = CInt(blueUpDown.Value)
 
-
-        sbx = SUBBAR_HEIGHT / 255 'サブバー幅/最大値
 
 
         numericTextBoxBuffer = greenUpDown.Value.ToString
@@ -1040,12 +1034,9 @@ Public Class ColorPaletteWindow
         Dim g As Integer
         Dim b As Integer
 
-        Dim sbx As Double
         r = CInt(redUpDown.Value)
         g = CInt(greenUpDown.Value)
         b = CInt(blueUpDown.Value)
-
-        sbx = SUBBAR_HEIGHT / 255 'サブバー幅/最大値
 
         numericTextBoxBuffer = blueUpDown.Value.ToString
 

@@ -5,18 +5,17 @@ Public Class Common
     ''' empty part, or more than four parts, returns an empty string.
     ''' </summary>
     Public Shared Function analyzeStringToTimeCode(str As String) As String
-        Dim ptr As Integer = inStrNum(str, ":")
         Dim strArray() As String
         Dim strSetting As String = ""
         Dim list As List(Of String)
-        strArray = str.Split(CChar(":"))
+        strArray = str.Split(":"c)
         list = New List(Of String)
         ' 小数点がある場合さらに分割する
         For i As Integer = 0 To strArray.Count - 1
-            If strArray(i).IndexOf(CChar(".")) = -1 Then
+            If strArray(i).IndexOf("."c) = -1 Then
                 list.Add(strArray(i))
             Else
-                Dim temp() As String = strArray(i).Split(CChar("."))
+                Dim temp() As String = strArray(i).Split("."c)
                 For j As Integer = 0 To temp.Length - 1
                     list.Add(temp(j))
                 Next
@@ -72,15 +71,15 @@ Public Class Common
         Dim strArray() As String
         Dim list As New List(Of String)
         ' 秒数を整数にする
-        strArray = str.Split(CChar(":"))
+        strArray = str.Split(":"c)
         ' 小数点がある場合さらに分割する
         For i = 0 To strArray.Length - 1
-            If strArray(i).IndexOf(CChar(".")) = -1 Then
+            If strArray(i).IndexOf("."c) = -1 Then
                 ' 小数点を含まない場合は、そのままAdd
                 list.Add(strArray(i))
             Else
                 ' 小数点を含む場合は、さらに分割して登録
-                Dim temp() As String = strArray(i).Split(CChar("."))
+                Dim temp() As String = strArray(i).Split("."c)
                 For j = 0 To temp.Length - 1
                     list.Add(temp(j))
                 Next
@@ -112,7 +111,7 @@ Public Class Common
 
         ' A format containing 'f' must end in ":f". Those two characters are cut off, and the
         ' tenths are appended after a '.'.
-        If format2.IndexOf(CChar("f")) >= 0 Then
+        If format2.IndexOf("f"c) >= 0 Then
             format2 = format.Substring(0, format2.Length - 2)
             flamSw = True
         End If
@@ -130,17 +129,17 @@ Public Class Common
         End If
 
         Dim setString As String = ""
-        If format2.IndexOf(CChar("H")) >= 0 Then
+        If format2.IndexOf("H"c) >= 0 Then
             setString = settime.Hour.ToString
         End If
-        If format2.IndexOf(CChar("m")) >= 0 Then
+        If format2.IndexOf("m"c) >= 0 Then
             If Not setString.Equals("") Then
                 setString = setString + ":"
             End If
             setString = setString + settime.Minute.ToString           ' 返却データへ追加
         End If
 
-        If format2.IndexOf(CChar("s")) >= 0 Then
+        If format2.IndexOf("s"c) >= 0 Then
             If Not setString.Equals("") Then
                 setString = setString + ":"
             End If
@@ -193,14 +192,12 @@ Public Class Common
         End If
         Dim timestr As String = Common.timeCodeIntegerToString(time, timeFormat)
         ' 分割して先頭にコロンを挿入
-        timestr = timestr.Replace(CChar("."), CChar(":"))
-        Dim ptr As Integer
-        Dim pieces() As String = timestr.Split(CChar(":"))
+        timestr = timestr.Replace("."c, ":"c)
+        Dim pieces() As String = timestr.Split(":"c)
         For i As Integer = pieces.Count - 1 To 0 Step -1
             If i <> pieces.Count - 1 Then
-                pieces(i) = pieces(i).PadLeft(2, CChar("0")) + "："
+                pieces(i) = pieces(i).PadLeft(2, "0"c) + "："
             End If
-            ptr += 1
         Next
 
         If Array.IndexOf(pieces, "00f") <> -1 Then

@@ -1,9 +1,6 @@
 Option Explicit On
 
 Imports System.IO
-Imports System.Security.AccessControl
-Imports Microsoft.Win32.SafeHandles
-Imports System.Runtime.InteropServices
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
@@ -129,9 +126,6 @@ Partial Public Class MainForm
         ' rangeObjectList holds indices into colorObjectList. The copy list stores those same
         ' entries, not new objects; pasting is where new SimpleColorObjects are built.
         If rangeObjectList.Count > 0 Then                                   '選択されている範囲がある場合
-
-            Dim minTime As Integer = colorObjectList(rangeObjectList(0)).StartTime
-            Dim maxTime As Integer = colorObjectList(rangeObjectList(rangeObjectList.Count - 1)).EndTime
             For i As Integer = 0 To rangeObjectList.Count - 1
                 copyColorObjectList.Add(colorObjectList(rangeObjectList(i)))
             Next
@@ -360,14 +354,10 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub GetReceivedBulkData(ByVal ar As IAsyncResult)
         Dim numBytesRead As UInteger
-        Dim asciiEncoder As New System.Text.ASCIIEncoding
-        Dim bytBuff() As Byte
-        Dim strCaption As String = ""
         Dim success As Boolean
 
         Try
 
-            bytBuff = Nothing
             ' Get the Async delegate that was passed in ar (the 2. argument in BeginInvoke):
             Dim caller As ReadFromDeviceDelegate = CType(ar.AsyncState, ReadFromDeviceDelegate)
             caller.EndInvoke(gbytRead_Buff, numBytesRead, success, ar)
@@ -565,7 +555,7 @@ Partial Public Class MainForm
             position += Def.PROJECT_VERSION.Length
         End If
 
-        Dim dataSize As Integer = System.BitConverter.ToInt32(buffer.ToArray, position)
+        Dim dataSize As Integer = System.BitConverter.ToInt32(buffer, position)
         position += 4
 
         fSort = True
@@ -586,14 +576,14 @@ Partial Public Class MainForm
         position += 3
 
         If (projectVersion >= Def.VERSION_LOOP) Then
-            dataSize = System.BitConverter.ToInt32(buffer.ToArray, position)
+            dataSize = System.BitConverter.ToInt32(buffer, position)
             position += 4
             For index As Integer = 0 To dataSize - 1
                 colorLoopList.Add(New List(Of Integer))
-                loopLength = System.BitConverter.ToInt32(buffer.ToArray, position)
+                loopLength = System.BitConverter.ToInt32(buffer, position)
                 position += 4
                 For i = 0 To loopLength - 1
-                    colorLoopList.Item(colorLoopList.Count - 1).Add(System.BitConverter.ToInt32(buffer.ToArray, position))
+                    colorLoopList.Item(colorLoopList.Count - 1).Add(System.BitConverter.ToInt32(buffer, position))
                     position += 4
                 Next i
             Next index

@@ -1,12 +1,10 @@
-Imports System.Drawing.Drawing2D
 Imports System.IO
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     Private Function GetAppPath() As String
-        Dim paf As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.CompanyName & "\" & Application.ProductName)
-        Return paf
+        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Application.CompanyName & "\" & Application.ProductName)
     End Function
 
     Private Sub colorBox_MouseDown(sender As Object, e As MouseEventArgs) Handles colorBox.MouseDown
@@ -148,7 +146,7 @@ Partial Public Class MainForm
         Dim regions As Region() = g.MeasureCharacterRanges(str, ft, New RectangleF(0, 0, 1000, 1000), format)
         Dim rect As RectangleF = regions(0).GetBounds(g)
         ' x is the horizontal centre and y the top. Text 40 wide at x=100 is drawn from 80.
-        g.DrawString(str, ft, brush, CSng(x - rect.Width / 2.0F), y, format)
+        g.DrawString(str, ft, brush, x - rect.Width / 2.0F, y, format)
     End Sub
 
     Private Sub graphAreaPanel_DoubleClick(sender As Object, e As EventArgs) Handles graphAreaPanel.DoubleClick
@@ -172,8 +170,6 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub graphAreaPanel_MouseUp(sender As Object, e As MouseEventArgs) Handles graphAreaPanel.MouseUp
-        Dim clearObjSelectSW As Boolean = False
-        Dim clearRangeSelectSW As Boolean = False
         ' One mouse-up is swallowed when the flag is set, skipping all selection handling.
         If fForcingMouseUp Then
             fForcingMouseUp = False
@@ -293,7 +289,7 @@ Partial Public Class MainForm
                             grabObjectsLength += (colorObjectList.Item(rangeObjectList.Item(index)).StartTime - colorObjectList.Item(rangeObjectList.Item(index - 1)).EndTime)
                         End If
                     Next
-                    Dim touchableTime As Double = ((grabObjectsLength / 100.0))
+                    Dim touchableTime As Double = grabObjectsLength / 100.0
                     grabObjectPercentageList.Clear()
                     Dim beforObjectEndTime As Integer
                     For index = 0 To grabObjectIdList.Count - 1

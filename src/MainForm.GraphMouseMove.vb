@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
@@ -30,7 +29,7 @@ Partial Public Class MainForm
         mouseMovePointAngle = getGraphAreaPanelMousePointDeglee(mouseMovePoint.X, mouseMovePoint.Y)
         ' The truncated index addresses timeline slots; the Double copy keeps the fraction for the
         ' hover edge tests further down.
-        indexOfTimeLine = CInt(Math.Truncate(mouseMovePointAngle * ms_width))
+        indexOfTimeLine = Math.Truncate(mouseMovePointAngle * ms_width)
         indexOfTimeLineDouble = mouseMovePointAngle * ms_width
 
         ' While a forced mouse-up is pending, only the previous-position fields are refreshed, so
@@ -51,7 +50,7 @@ Partial Public Class MainForm
                     If Math.Abs(beforIndexOfTimeLine - indexOfTimeLine) > (circleTime / 4) Then
                         mouseMovePoint.X = (Me.graphAreaPanel.Width / 2)
                         mouseMovePointAngle = getGraphAreaPanelMousePointDeglee(mouseMovePoint.X, mouseMovePoint.Y)
-                        indexOfTimeLine = CInt(Math.Truncate(mouseMovePointAngle * ms_width))
+                        indexOfTimeLine = Math.Truncate(mouseMovePointAngle * ms_width)
                         indexOfTimeLineDouble = mouseMovePointAngle * ms_width
                         fRedraw = True '再描画
                     End If
@@ -61,7 +60,7 @@ Partial Public Class MainForm
                     If Math.Abs(indexOfTimeLine - beforIndexOfTimeLine) > (circleTime / 4) Then
                         mouseMovePoint.X = (Me.graphAreaPanel.Width / 2) - 1
                         mouseMovePointAngle = getGraphAreaPanelMousePointDeglee(mouseMovePoint.X, mouseMovePoint.Y)
-                        indexOfTimeLine = CInt(Math.Truncate(mouseMovePointAngle * ms_width))
+                        indexOfTimeLine = Math.Truncate(mouseMovePointAngle * ms_width)
                         indexOfTimeLineDouble = mouseMovePointAngle * ms_width
                         fRedraw = True '再描画
                     End If
@@ -84,7 +83,6 @@ Partial Public Class MainForm
             Dim fInfo As String
             If cObject IsNot Nothing Then
                 If cObject.FadeInTime > 0 Then 'フェードあり
-                    fInfo = ""
                     fInfo = "FadeInTime:" & Common.timeCodeIntegerToString(cObject.FadeInTime, "H:m:s:f")
                     Me.graphAreaToolTip.SetToolTip(Me.graphAreaPanel, fInfo)
                     fFadet = True
@@ -263,7 +261,7 @@ Partial Public Class MainForm
 
 
 
-                            Me.grabObjectsLength = Me.grabObjectsLength + -(Me.grabMoveNum)
+                            Me.grabObjectsLength -= Me.grabMoveNum
 
 
                             If 0 <= Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime - Me.grabObjectsLength And Me.checkColorObjectTimeIntersects(Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime - Me.grabObjectsLength, Me.colorObjectList(Me.grabObjectIdList(Me.grabObjectIdList.Count - 1)).EndTime - Me.grabObjectsLength + grabObjectsLength, Me.grabObjectIdList.ToArray) = False Then
@@ -330,7 +328,7 @@ Partial Public Class MainForm
                         Else
                             '右側
 
-                            Me.grabObjectsLength = Me.grabObjectsLength + (Me.grabMoveNum)
+                            Me.grabObjectsLength += Me.grabMoveNum
 
 
                             ' Right-edge stretch: the end must stay below timeline_len. Holding
@@ -419,7 +417,7 @@ Partial Public Class MainForm
                     ' so the range end always comes from a point on the circle.
                     Dim rect As Rectangle
                     Dim sc As Point = Me.graphAreaPanel.PointToScreen(New Point(0, 0))
-                    rect = New Rectangle(CInt(sc.X), CInt(sc.Y), Me.graphAreaPanel.Width, Me.graphAreaPanel.Height)
+                    rect = New Rectangle(sc.X, sc.Y, Me.graphAreaPanel.Width, Me.graphAreaPanel.Height)
                     Cursor.Clip = rect
                     rangeEnd = Me.getCircleStartTime + Me.indexOfTimeLine
                     Me.RangeLabel.Visible = True
@@ -434,7 +432,7 @@ Partial Public Class MainForm
                         ' The edge zone is 30% of the span, capped at circleTime / 24. For
                         ' example, a span of 1000 gives 300, and with circleTime 3600 the cap is
                         ' 150.
-                        Dim circleMin As Double = (((lastObject.EndTime - firstObject.StartTime) / 10) * 3)
+                        Dim circleMin As Double = ((lastObject.EndTime - firstObject.StartTime) / 10) * 3
 
                         If circleMin > (Me.circleTime / 24) Then
                             circleMin = (Me.circleTime / 24)
@@ -451,7 +449,7 @@ Partial Public Class MainForm
                         ' whole value, unlike the range case above.
                         Dim needWidth As Integer = Me.getCircleStartTime + Me.indexOfTimeLineDouble
                         Dim Obj As Object = Me.colorObjectList(Me.selectObjectId)
-                        Dim circleMin As Double = (((Obj.Duration / 10) * 3))
+                        Dim circleMin As Double = (Obj.Duration / 10) * 3
 
                         If circleMin > (Me.circleTime / 24) Then
                             circleMin = (Me.circleTime / 24)

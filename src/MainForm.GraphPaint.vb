@@ -123,13 +123,7 @@ Partial Public Class MainForm
         End If
 
         '選択されている範囲を描く
-        Dim startRangeObj As Object = Nothing
-        Dim endRangeObj As Object = Nothing
-
         If rangeObjectList.Count > 0 Then
-            startRangeObj = colorObjectList(rangeObjectList(0))
-            endRangeObj = colorObjectList(rangeObjectList.Count - 1)
-
             ' A range end that is off this circle is clamped, the start to 0° and the end to 360°.
             Dim startRange As Integer = viewObjectIndexList.IndexOf(rangeObjectList(0))
 
@@ -406,15 +400,13 @@ Partial Public Class MainForm
             Return Nothing
         End If
 
-        Dim gradationList As New List(Of Color)
-
         Dim distanceR As Integer = CInt(endColor.R) - CInt(startColor.R)
         Dim distanceG As Integer = CInt(endColor.G) - CInt(startColor.G)
         Dim distanceB As Integer = CInt(endColor.B) - CInt(startColor.B)
         Dim devideR, devideG, devideB As Double
-        devideR = CDbl(distanceR) / CDbl(len)
-        devideG = CDbl(distanceG) / CDbl(len)
-        devideB = CDbl(distanceB) / CDbl(len)
+        devideR = distanceR / len
+        devideG = distanceG / len
+        devideB = distanceB / len
         Return Color.FromArgb(CInt(startColor.R + (devideR * index)), _
                               CInt(startColor.G + (devideG * index)), _
                               CInt(startColor.B + (devideB * index)))
@@ -483,8 +475,8 @@ Partial Public Class MainForm
         Dim I As Integer
         If fInputpropertyCtrl = False Then
             If rangeObjectList.Count > 0 Then
-                okCancelDialog.setParameter("", "[" & Common.timeCodeIntegerToString(colorObjectList(CType(rangeObjectList(0), Integer)).StartTime, "H:m:s:f") & _
-                                            "]から[" & Common.timeCodeIntegerToString(colorObjectList(CType(rangeObjectList(rangeObjectList.Count - 1), Integer)).EndTime, "H:m:s:f") & _
+                okCancelDialog.setParameter("", "[" & Common.timeCodeIntegerToString(colorObjectList(rangeObjectList(0)).StartTime, "H:m:s:f") & _
+                                            "]から[" & Common.timeCodeIntegerToString(colorObjectList(rangeObjectList(rangeObjectList.Count - 1)).EndTime, "H:m:s:f") & _
                                             "]に含まれるオブジェクトを削除します。" & vbCrLf & "よろしいですか？")
                 ' Cancel returns before the selection is cleared, so the range stays selected.
                 If okCancelDialog.ShowDialog = Windows.Forms.DialogResult.Cancel Then
@@ -495,7 +487,7 @@ Partial Public Class MainForm
                 ' still to be removed. This expects rangeObjectList in ascending order.
                 ' removeColorObject drops any loop that holds a deleted index and shifts the rest.
                 For I = rangeObjectList.Count - 1 To 0 Step -1
-                    removeColorObject(CType(rangeObjectList(I), Integer), False)
+                    removeColorObject(rangeObjectList(I), False)
                 Next
 
             Else

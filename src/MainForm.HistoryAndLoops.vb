@@ -1,4 +1,3 @@
-Imports System
 Imports System.IO
 
 Partial Public Class MainForm
@@ -201,7 +200,6 @@ Partial Public Class MainForm
     End Function
 
     Private Sub addFileHistoryList(ByVal path As String)
-        Dim label_ As Label
         Dim dat As List(Of Byte) = New List(Of Byte)
         Dim index As Int32
 

@@ -11,7 +11,7 @@ Partial Public Class MainForm
             Dim fadeInGradBrush As System.Drawing.Drawing2D.LinearGradientBrush
             ' Each 100 ms tick advances playback by the magnification. The result is stored as an
             ' Integer, so fractional speeds are rounded.
-            simulateTotalCounter += 1 * simulateMagnification
+            simulateTotalCounter += simulateMagnification
             ' The graph scrolls 4 steps once playback passes the visible window. Example: with
             ' circleTime 400 each step is 100, so from Value 0 it scrolls when the counter exceeds
             ' 400.
@@ -21,17 +21,9 @@ Partial Public Class MainForm
             Dim curSimulateObj As Object
             curSimulateObj = indexAtColorObject(simulateTotalCounter)
 
-            Dim startIdx, endIdx, nowIdx, intervalIdx As Integer
+            Dim nowIdx As Integer
             Dim g As Graphics
-            Dim fIsSetDrawToGraphics As Boolean
-            Dim fFound As Boolean
 
-            startIdx = 0
-            endIdx = colorObjectList.IndexOf(curSimulateObj)
-            intervalIdx = -1
-
-            fIsSetDrawToGraphics = False
-            fFound = False
             nowIdx = colorObjectList.IndexOf(curSimulateObj)
 
             ' The whole update runs under syncObj, so other holders of the lock see the loop and
@@ -94,8 +86,6 @@ Partial Public Class MainForm
                                     ' 1600 + 100 + 600 = 2300, and c_x later becomes 50.
                                     curSimulateObj.StartTime = simulateLoopBaseLastObject.EndTime + (relStartTime + (simulateTotalLength * thisRoundCount))
                                     curSimulateObj.EndTime = curSimulateObj.StartTime + curSimulateObj.Duration
-                                    endIdx = lCnt
-                                    startIdx = 1
                                     simulateDummyObjFirstRun = True
                                 End If
                                 objChecker = Nothing

@@ -148,13 +148,13 @@ Partial Public Class MainForm
                                     ' BitConverter uses machine byte order, which is little-endian
                                     ' on Windows x86 and x64. The first index and last entry must
                                     ' fit in an Int16.
-                                    byteData = CType(BitConverter.GetBytes(CType(loopFirstIndex, Short)), Byte())
+                                    byteData = BitConverter.GetBytes(CType(loopFirstIndex, Short))
                                     For j As Integer = 0 To byteData.Count - 1
                                         sendData(pVal) = byteData(j)
                                         pVal += 1
                                     Next
 
-                                    byteData = CType(BitConverter.GetBytes(CType(loopLastIndex, Short)), Byte())
+                                    byteData = BitConverter.GetBytes(CType(loopLastIndex, Short))
                                     For j As Integer = 0 To byteData.Count - 1
                                         sendData(pVal) = byteData(j)
                                         pVal += 1
@@ -349,10 +349,9 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ToolStripMenuItem_Setting_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Setting.DropDownOpening
-        Dim showSetParam As Boolean = True
         ToolStripMenuItem_Setting_AlwaysSimulate.Enabled = myDeviceDetected
         ' SetParam is shown only if Shift is held when the menu opens.
-        ToolStripMenuItem_Setting_SetParam.Visible = showSetParam And My.Computer.Keyboard.ShiftKeyDown
+        ToolStripMenuItem_Setting_SetParam.Visible = My.Computer.Keyboard.ShiftKeyDown
     End Sub
 
     Private Sub setSimulateColor(ByVal col As Color)
@@ -488,18 +487,12 @@ Partial Public Class MainForm
         ' マウスポインターの相対座標（角）
         Dim ptCenter As New Point(graphAreaPanel.Width / 2, graphAreaPanel.Height / 2)
 
-        ' マウスポインターの相対座標
-        Dim mp As New Point
-
         ' 回転角度値
         Dim radian As Double
 
-        Dim x As Integer = graphAreaPanel.Width / 2
-
         ' マウスポインターの相対座標を計算
-        mp = New Point(baseX, baseY)
-        Dim x1 As Integer = mp.X - ptCenter.X
-        Dim y1 As Integer = mp.Y - ptCenter.Y
+        Dim x1 As Integer = baseX - ptCenter.X
+        Dim y1 As Integer = baseY - ptCenter.Y
         ' 回転角度を計算
         radian = Math.Atan2(y1, x1)
         ' Atan2 works in screen coordinates, with y pointing down. Adding 360 to non-positive
@@ -620,8 +613,7 @@ Partial Public Class MainForm
         Dim g As Graphics = e.Graphics
 
         ' 三角形の描画
-        Dim pts() As PointF = {New PointF(0, 0), New PointF(0, 0), New PointF(0, 0)}
-        Dim ptr As PointF() = pts
+        Dim ptr() As PointF = {New PointF(0, 0), New PointF(0, 0), New PointF(0, 0)}
         Dim pen As Pen = New Pen(Color.Black, 5)
         Dim pt1 As Point
         Dim pt2 As Point

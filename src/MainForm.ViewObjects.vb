@@ -9,7 +9,6 @@ Partial Public Class MainForm
         Dim topPosition As Integer
         Dim loop_i As Integer
         Dim start_i As Integer
-        Dim count_i As Integer
         Dim position_i As Integer
         Dim DrawingLoopCount As Integer
         Dim start_position As Integer
@@ -70,13 +69,10 @@ Partial Public Class MainForm
             End If
 
             For start_i = 0 To colorLoopList.Count - 1
-                Dim loopStartIndex As Integer = 0 '第一配置の位置を定める用
                 ' A loop entry is a list of object indices, and it is expanded only when its last
                 ' index is this object.
                 If colorLoopList(start_i)(colorLoopList(start_i).Count - 1) = loop_i Then
                     Dim startTime As Integer 'event発火時間
-                    Dim endTime 'event削除時間
-                    Dim loopFirstStartTime 'ループ先頭eventの開始時間
                     Dim modDuration As Integer '1ループあたりの時間
                     Dim drawingEventStartTime As Integer 'event位置決定indexの開始時間
                     Dim preEndTime As Integer '1つ前のeventのendtime
@@ -87,10 +83,6 @@ Partial Public Class MainForm
                     If startTime < 0 Then
                         startTime = 0
                     End If
-
-                    '終了時間の取得
-                    endTime = colorObjectList(colorLoopList(start_i)(colorLoopList(start_i).Count - 1)).EndTime
-                    loopFirstStartTime = colorObjectList(colorLoopList(start_i)(0)).StartTime
 
                     '１ループあたりの時間
                     modDuration = colorObjectList(colorLoopList(start_i)(colorLoopList(start_i).Count - 1)).EndTime - _
@@ -112,7 +104,7 @@ Partial Public Class MainForm
                     If (loop_i < colorObjectList.Count - 1) Then
                         limit_position = colorObjectList(loop_i + 1).StartTime
                     Else
-                        limit_position = Common.timeCodeStringToInteger("23:59:59:" & 9)
+                        limit_position = Common.timeCodeStringToInteger("23:59:59:9")
 
                     End If
 
@@ -134,9 +126,7 @@ Partial Public Class MainForm
                     nowEndTime = 0 'まずは無し
 
                     loop_flag = True
-                    count_i = 0 '何秒後に開始するかを定める
                     While (loop_flag)
-                        count_i = count_i + 1
 
                         'True:表示対象
                         inView_flag = True
@@ -226,7 +216,6 @@ Partial Public Class MainForm
                             DrawingLoopCount = 0
                             preEndTime = 0
                         End If
-                        loopStartIndex += 1
                     End While
                 End If
                 ' Once an object spans the whole window, the remaining loop entries are not

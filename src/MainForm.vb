@@ -1,6 +1,5 @@
 Imports ColorControllerLite.WinUSB
 Imports System.Threading
-Imports System.ComponentModel.BackgroundWorker
 Imports System.Timers
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _

@@ -1,6 +1,3 @@
-Imports System.Drawing
-Imports System
-
 Public Class PieParam
     Public StartAngle As Single									' 0～360まで 単位[°]
     Public EndAngle As Single									' 0～360まで 単位[°]
@@ -143,7 +140,7 @@ Public Class SimpleColorObject
         Me.FadeInTime = BitConverter.ToInt32(data, 0)
 
         ' 塗り色
-        Me.BaseColor = Color.FromArgb(CType(buffer(cnt), Integer), CType(buffer(cnt + 1), Integer), CType(buffer(cnt + 2), Integer))
+        Me.BaseColor = Color.FromArgb(buffer(cnt), buffer(cnt + 1), buffer(cnt + 2))
         ' The colour is read back with alpha 255, whatever alpha it had when saved.
         cnt += 3
         ' 白

@@ -1,5 +1,3 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' Property grid for one SimpleColorObject, with column 0 holding names and column 1 holding
 ''' values; edits go straight into the shown object.
@@ -116,7 +114,6 @@ Public Class SimpleColorEffectPropertyControl
     ' パラメータ用グリッド描画
     '**********************************************
     Private Sub DataGridView_CellPainting(ByVal sender As Object, ByVal e As Windows.Forms.DataGridViewCellPaintingEventArgs) Handles DataGridView.CellPainting
-        Const TRACK_WDITH As Integer = 1
         Dim newPaintParts As DataGridViewPaintParts
         Dim g As Graphics = e.Graphics
         Dim selected As Boolean = False

@@ -1,5 +1,3 @@
-Imports System.Drawing.Drawing2D
-
 Public Class VersionWindow
 
 #Region "フォームコンストラクタ"
