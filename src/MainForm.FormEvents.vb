@@ -108,7 +108,7 @@ Partial Public Class MainForm
         '状態表示領域にUSB接続ステータス表示用のオブジェクトを追加し、未接続と表示
         statusLabel = New ToolStripStatusLabel
         ' The status starts as not connected, in red, whatever the device state is.
-        statusLabel.Text = "未接続"
+        statusLabel.Text = SYSTEM_NOT_CONNECTION
         statusLabel.ForeColor = Color.Red
         StatusStrip.Items.Add(statusLabel)
 
