@@ -27,10 +27,10 @@ Partial Public Class MainForm
             End If
         End If
 
-        Dim dt = Common.timeCodeIntegerToString(time, TimecodeFormat)
-        dt = dt.Replace("."c, ":"c)
+        Dim timeStr = Common.timeCodeIntegerToString(time, TimecodeFormat)
+        timeStr = timeStr.Replace("."c, ":"c)
 
-        Dim arr = dt.Split(":"c)
+        Dim arr = timeStr.Split(":"c)
 
         ' Units are added from the last field backwards, so TimecodeUnits(0) always belongs to the
         ' last field.
