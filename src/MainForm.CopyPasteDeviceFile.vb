@@ -81,15 +81,15 @@ Partial Public Class MainForm
                 End If
             End If
         Next
-        Return -1
+        Return Def.NONE
     End Function
 
     ''' <summary>
     ''' -1 in rangeStart and rangeEnd means that no range is selected.
     ''' </summary>
     Private Sub clearRangeSelectInfo()
-        rangeStart = -1
-        rangeEnd = -1
+        rangeStart = Def.NONE
+        rangeEnd = Def.NONE
         RangeLabel.Visible = False
         If rangeObjectList IsNot Nothing Then
             rangeObjectList.Clear()
@@ -131,7 +131,7 @@ Partial Public Class MainForm
             Next
 
             copyDuration = Math.Max(rangeStart, rangeEnd) - Math.Min(rangeStart, rangeEnd)
-        ElseIf selectObjectId > -1 Then                                     '一つのオブジェクトを選択していた場合
+        ElseIf selectObjectId > Def.NONE Then                                     '一つのオブジェクトを選択していた場合
             copyColorObjectList.Add(colorObjectList(selectObjectId))
         End If
 
@@ -152,7 +152,7 @@ Partial Public Class MainForm
             Dim pasteData = copyColorObjectList(0)
             Dim circleStartTime As Integer = getCircleStartTime()
             Dim startTime As Integer = circleStartTime + indexOfTimeLine
-            If ((checkColorObjectTimeIntersects(startTime, startTime + pasteData.Duration, -1)) = False) Then
+            If ((checkColorObjectTimeIntersects(startTime, startTime + pasteData.Duration, Def.NONE)) = False) Then
                 Dim pasteColorObj As SimpleColorObject = New SimpleColorObject(pasteData)
                 pasteColorObj.StartTime = startTime
                 pasteColorObj.EndTime = startTime + pasteColorObj.Duration
@@ -186,7 +186,7 @@ Partial Public Class MainForm
                 ' An item that starts before item 0 lands before startTime.
                 distance += If(i = 0, 0, copyColorObjectList(i).StartTime - copyColorObjectList(i - 1).StartTime)
                 start = startTime + distance
-                If (checkColorObjectTimeIntersects(start, start + copyColorObjectList(i).Duration, -1)) Then
+                If (checkColorObjectTimeIntersects(start, start + copyColorObjectList(i).Duration, Def.NONE)) Then
                     okDialog.setParameter("", "貼り付け先にオブジェクトが存在します。")
                     okDialog.ShowDialog()
                     Return
@@ -233,7 +233,7 @@ Partial Public Class MainForm
         For i As Integer = copyColorObjectList.Count - 1 To 0 Step -1
             distance += If(i = copyColorObjectList.Count - 1, 0, Math.Abs(copyColorObjectList(i).EndTime - copyColorObjectList(i + 1).EndTime))
             start = startTime + distance
-            If (checkColorObjectTimeIntersects(start, start + copyColorObjectList(i).Duration, -1)) Then
+            If (checkColorObjectTimeIntersects(start, start + copyColorObjectList(i).Duration, Def.NONE)) Then
                 okDialog.setParameter("", "貼り付け先にオブジェクトが存在します。")
                 okDialog.ShowDialog()
                 ' Cleared here because nothing was added.

@@ -66,11 +66,11 @@ Partial Public Class MainForm
         updateGraphHtrackBar()
 
         'グラフビュー関連のフラグ等を初期化
-        preSelectObjectId = -1              '前に選択されていたオブジェクトのIDをクリア
+        preSelectObjectId = Def.NONE              '前に選択されていたオブジェクトのIDをクリア
         isGrabColor = False                 '滴ツールを使用していないフラグ
         ' -1 is the "no object" value that the delete key checks for.
-        selectObjectId = -1                 '選択オブジェクトを初期化
-        grabObjectId = -1                   '滴ツールで選択したオブジェクトを初期化
+        selectObjectId = Def.NONE                 '選択オブジェクトを初期化
+        grabObjectId = Def.NONE                   '滴ツールで選択したオブジェクトを初期化
 
         '滴ツール用色領域を初期化
         Me.SuspendLayout()
@@ -126,7 +126,7 @@ Partial Public Class MainForm
         'カラーシミュレート関連パラメータを初期化
         setSimulateColor(Color.Black)       '色黒をセット
         ' -1 marks no current object, which matches the black colour set just above.
-        simulateCurrentColorIndex = -1      '現在のオブジェクト位置は「-1」＝色黒
+        simulateCurrentColorIndex = Def.NONE      '現在のオブジェクト位置は「-1」＝色黒
 
         '表示オブジェクト関連
         viewObjectRectList = New List(Of Rectangle)             '円表示エリアを初期化
@@ -145,9 +145,9 @@ Partial Public Class MainForm
         fInputpropertyCtrl = False          'キー入力オブジェクトのプロパティコントロール受付はオフ
 
         '! レンジ仮パラメータを初期化
-        rangeStart = -1                     'レンジスタート地点を初期化
+        rangeStart = Def.NONE                     'レンジスタート地点を初期化
         ' -1 marks that no range has been set.
-        rangeEnd = -1                       'レンジエンド地点を初期化
+        rangeEnd = Def.NONE                       'レンジエンド地点を初期化
 
         'パレットイメージを生成
         palette_bmp = New Bitmap(colorBox.Width, colorBox.Height)
@@ -252,13 +252,13 @@ Partial Public Class MainForm
         fForcingMouseUp = False
 
         'グラフ再生タイムバーの初期位置を設定
-        beforIndexOfTimeLine = -1
+        beforIndexOfTimeLine = Def.NONE
 
         '倍率初期化
         simulateMagnification = 1
 
         'カラーシミュレート用レコードインデックス
-        simulateLoopIndex = -1
+        simulateLoopIndex = Def.NONE
 
         'ファイル履歴アイテムを更新
         updateFileHistoryDropDownList()
@@ -438,18 +438,18 @@ Partial Public Class MainForm
                     rangeObjectList.Clear()
                 Else
                     ' -1 means nothing is selected, so no object is removed.
-                    If selectObjectId > -1 Then
+                    If selectObjectId > Def.NONE Then
                         'selectObjectIdを変えないためredrawをfalseに
                         removeColorObject(selectObjectId, False)
                     End If
                 End If
                 ' After a removal the old indices no longer match, so both the single selection
                 ' and the range are cleared.
-                selectObjectId = -1
+                selectObjectId = Def.NONE
                 rangeObjectList.Clear()
                 SimpleColorObjectPropertyControl.clearObjectProperty()
             ElseIf e.KeyCode = Keys.Escape Then
-                selectObjectId = -1
+                selectObjectId = Def.NONE
                 rangeObjectList.Clear()
                 clearRangeSelectInfo()
                 SimpleColorObjectPropertyControl.clearObjectProperty()

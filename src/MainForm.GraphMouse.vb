@@ -46,7 +46,7 @@ Partial Public Class MainForm
         If isGrabColor And New Rectangle(0, 0, graphAreaPanel.Width, graphAreaPanel.Height).Contains(mousePoint) Then
             ' The new span must not overlap any existing object, so start and end uniquely
             ' identify it in the lookup below.
-            If checkColorObjectTimeIntersects(newObjectStartTime, newObjectStartTime + newObjectLength, -1) = False Then
+            If checkColorObjectTimeIntersects(newObjectStartTime, newObjectStartTime + newObjectLength, Def.NONE) = False Then
                 colorObjectList.Add(New SimpleColorObject(newObjectStartTime, newObjectStartTime + newObjectLength))
                 fSort = True
                 ' The position is looked up by times instead of assuming the last slot.
@@ -184,7 +184,7 @@ Partial Public Class MainForm
             Dim rangeMin As Integer = Math.Min(rangeStart, rangeEnd)
             Dim rangeMax As Integer = Math.Max(rangeStart, rangeEnd)
             grabObjectsLength = 0
-            If rangeMin > -1 And rangeMax > -1 Then
+            If rangeMin > Def.NONE And rangeMax > Def.NONE Then
                 Dim rangeRect As Rectangle = New Rectangle(rangeMin, 0, rangeMax - rangeMin, 10)
                 For index = 0 To colorObjectList.Count - 1
                     Dim o_obj As Object = colorObjectList(index)
@@ -200,8 +200,8 @@ Partial Public Class MainForm
             End If
         End If
         fDragging = False
-        rangeStart = -1
-        rangeEnd = -1
+        rangeStart = Def.NONE
+        rangeEnd = Def.NONE
         If grabObjectIdList.Count > 0 Then
             ' The property panel shows a single grabbed object. Several grabbed objects clear it.
             If grabObjectIdList.Count = 1 Then
@@ -213,8 +213,8 @@ Partial Public Class MainForm
         grabObjectIdList.Clear()
 
         If rangeStart = rangeEnd Then
-            rangeStart = -1
-            rangeEnd = -1
+            rangeStart = Def.NONE
+            rangeEnd = Def.NONE
             Me.RangeLabel.Visible = False
         End If
         updateColorObjectFadeParameter(False)
@@ -262,9 +262,9 @@ Partial Public Class MainForm
             hitObject = Me.getContaintsViewObject(indexOfTimeLine)
             If Not hitObject Is Nothing Then
                 selectObjectId = colorObjectList.IndexOf(hitObject)
-                preSelectObjectId = -1
+                preSelectObjectId = Def.NONE
             Else
-                selectObjectId = -1
+                selectObjectId = Def.NONE
             End If
             If rangeObjectList.Count > 0 Then
                 'レンジ選択中
@@ -332,9 +332,9 @@ Partial Public Class MainForm
                     Cursor.Current = Cursors.Hand
                     ' Cleared so the single-object branch below does not run and wipe the range
                     ' being dragged.
-                    selectObjectId = -1
+                    selectObjectId = Def.NONE
                     hitSW = True
-                ElseIf selectObjectId <> -1 And My.Computer.Keyboard.CtrlKeyDown Then
+                ElseIf selectObjectId <> Def.NONE And My.Computer.Keyboard.CtrlKeyDown Then
                     'レンジ選択中にオブジェクトをクリック
                     If hitObject.StartTime < colorObjectList.Item(rangeObjectList.Item(0)).StartTime Then
                         baseIndex = rangeObjectList.Item(rangeObjectList.Count - 1)
@@ -349,10 +349,10 @@ Partial Public Class MainForm
                     fDragging = True
                     ' This is reset so the single-object branch below does not clear the range
                     ' just built.
-                    selectObjectId = -1
+                    selectObjectId = Def.NONE
                 End If
             End If
-            If selectObjectId > -1 Then
+            If selectObjectId > Def.NONE Then
                 'オブジェクトをクリック
                 clearRangeSelectInfo()
                 SimpleColorObjectPropertyControl.setObjectProperty(colorObjectList.Item(selectObjectId), selectObjectId)
@@ -418,8 +418,8 @@ Partial Public Class MainForm
         fTimerScrollRun = False
         grabEndTime = False
         ' -1 marks that no previous angle or index is known.
-        beforMousePointAngle = -1
-        beforIndexOfTimeLine = -1
+        beforMousePointAngle = Def.NONE
+        beforIndexOfTimeLine = Def.NONE
 
         fForcingMouseUp = False
         activeTimelineLabel.Text = "0:0:0.0"

@@ -43,7 +43,7 @@ Partial Public Class MainForm
         ' A jump of more than a quarter circle between two moves is treated as the pointer
         ' wrapping past the top. At either end of the scroll range the point is pinned to the
         ' panel centre column instead, and a forced mouse-up follows at the end of the handler.
-        If (fDragging = True Or grabObjectIdList.Count > 0) AndAlso beforIndexOfTimeLine > -1 Then
+        If (fDragging = True Or grabObjectIdList.Count > 0) AndAlso beforIndexOfTimeLine > Def.NONE Then
             If Me.graphScrollBar.Value = 0 Then
                 If indexOfTimeLine > beforIndexOfTimeLine Then
                     ' With circleTime 3600, a jump of more than 900 counts as a wrap.
@@ -443,7 +443,7 @@ Partial Public Class MainForm
 
                             Cursor.Current = Cursors.VSplit
                         End If
-                    ElseIf Me.selectObjectId > -1 Then
+                    ElseIf Me.selectObjectId > Def.NONE Then
 
                         ' This is an Integer here, so the Double sum is rounded to the nearest
                         ' whole value, unlike the range case above.
@@ -469,10 +469,10 @@ Partial Public Class MainForm
                     Me.preSelectObjectId = Me.colorObjectList.IndexOf(tObject)
 
                     If Me.preSelectObjectId = selectObjectId Then
-                        preSelectObjectId = -1
+                        preSelectObjectId = Def.NONE
                     End If
                 Else
-                    preSelectObjectId = -1
+                    preSelectObjectId = Def.NONE
                 End If
 
             End If

@@ -75,7 +75,7 @@ Partial Public Class MainForm
         Next
 
         '選択されているオブジェクトを描く
-        If selectObjectId <> -1 Then
+        If selectObjectId <> Def.NONE Then
             ' IndexOf gives -1 when the selected object is not on the circle now in view, and then
             ' nothing is outlined.
             selectOb = viewObjectIndexList.IndexOf(selectObjectId)
@@ -98,7 +98,7 @@ Partial Public Class MainForm
             End If
         End If
 
-        If preSelectObjectId <> -1 Then
+        If preSelectObjectId <> Def.NONE Then
             viewOb = viewObjectIndexList.IndexOf(preSelectObjectId)
 
             If viewOb > -1 Then
@@ -158,7 +158,7 @@ Partial Public Class MainForm
         End If
 
         '範囲選択している箇所をハイライト
-        If rangeStart <> -1 And rangeEnd <> -1 Then
+        If rangeStart <> Def.NONE And rangeEnd <> Def.NONE Then
 
             ' Min and max make a drag in either direction give the same span.
             Dim startr As Integer = Math.Min(rangeStart, rangeEnd)
@@ -449,7 +449,7 @@ Partial Public Class MainForm
             graphAreaPanelContextMenuStrip_Copy.Enabled = True
         End If
 
-        If selectObjectId <> -1 Then
+        If selectObjectId <> Def.NONE Then
             graphAreaPanelContextMenuStrip_ObjectLoop.Enabled = True
             graphAreaPanelContextMenuStrip_Delete.Enabled = True
             graphAreaPanelContextMenuStrip_Copy.Enabled = True
@@ -491,7 +491,7 @@ Partial Public Class MainForm
                 Next
 
             Else
-                If selectObjectId > -1 Then
+                If selectObjectId > Def.NONE Then
                     removeColorObject(selectObjectId, False)
                 End If
             End If
@@ -500,7 +500,7 @@ Partial Public Class MainForm
         ' This runs even when fInputpropertyCtrl blocked the deletion, so the selection is always
         ' cleared.
         rangeObjectList.Clear()
-        selectObjectId = -1
+        selectObjectId = Def.NONE
 
         SimpleColorObjectPropertyControl.clearObjectProperty()
 
@@ -520,7 +520,7 @@ Partial Public Class MainForm
             Return
         End If
 
-        Dim selected As Object = If(selectObjectId > -1, colorObjectList(selectObjectId), Nothing)
+        Dim selected As Object = If(selectObjectId > Def.NONE, colorObjectList(selectObjectId), Nothing)
         quickSort(0, colorObjectList.Count - 1)
         fSort = False
         ' The selection and the property grid stay on the selected cue at its new index.

@@ -124,7 +124,7 @@ Partial Public Class MainForm
 
             grabObjectsLength = 0
 
-            If startTime > -1 And endTime > -1 Then
+            If startTime > Def.NONE And endTime > Def.NONE Then
                 ' The range spans y 0..10 and each object spans y 3..9, so only the time axis
                 ' decides containment. An object is picked only if it lies wholly inside the
                 ' range.
@@ -143,8 +143,8 @@ Partial Public Class MainForm
         End If
 
         fDragging = False
-        rangeStart = -1
-        rangeEnd = -1
+        rangeStart = Def.NONE
+        rangeEnd = Def.NONE
 
         ' Exactly one grabbed object fills the property panel. Several clear it. None leaves it
         ' unchanged.
@@ -161,8 +161,8 @@ Partial Public Class MainForm
         ' Both ends were set to -1 just above, so this branch always runs and the range label is
         ' hidden.
         If rangeStart = rangeEnd Then
-            rangeStart = -1
-            rangeEnd = -1
+            rangeStart = Def.NONE
+            rangeEnd = Def.NONE
             RangeLabel.Visible = False
         End If
 
@@ -408,7 +408,7 @@ Partial Public Class MainForm
     ''' time, or -1 if there is none.
     ''' </summary>
     Private Function getFasterNearObjectIndex(time As Int32) As Int32
-        Dim nearLen As Int32 = timeline_len, index As Int32 = -1, i As Int32
+        Dim nearLen As Int32 = timeline_len, index As Int32 = Def.NONE, i As Int32
 
         For i = 0 To colorObjectList.Count - 1
             If colorObjectList(i).StartTime < time Then
@@ -482,7 +482,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub graphAreaPanelContextMenuStrip_LoopRelease_Click(sender As Object, e As EventArgs) Handles graphAreaPanelContextMenuStrip_LoopRelease.Click
-        Dim i As Int32, index As Int32 = -1
+        Dim i As Int32, index As Int32 = Def.NONE
 
         okCancelDialog.setParameter("", "選択されているオブジェクトが登録されているループグループを削除します。" & ControlChars.NewLine & "宜しいですか？")
         If okCancelDialog.ShowDialog() = DialogResult.Cancel Then
@@ -498,7 +498,7 @@ Partial Public Class MainForm
             End If
         Next
 
-        If index = -1 Then
+        If index = Def.NONE Then
             Exit Sub
         End If
 

@@ -35,12 +35,12 @@ Partial Public Class MainForm
                     ' LOOP_NONE marks that no nearby object was found. It stops this search from
                     ' running on every tick until a real object is hit again and the index is
                     ' reset to -1.
-                    If simulateLoopIndex = -1 And Not simulateLoopIndex = Def.LOOP_NONE Then
+                    If simulateLoopIndex = Def.NONE And Not simulateLoopIndex = Def.LOOP_NONE Then
 
                         Dim nearIdx As Integer
                         nearIdx = getFasterNearObjectIndex(simulateTotalCounter)
 
-                        If nearIdx = -1 Then
+                        If nearIdx = Def.NONE Then
                             simulateLoopIndex = Def.LOOP_NONE
                         Else
                             simulateLoopBaseLastObject = colorObjectList(nearIdx)
@@ -56,7 +56,7 @@ Partial Public Class MainForm
                         End If
                     End If
                     simulateDummyObjFirstRun = False
-                    If simulateLoopIndex > -1 And Not simulateLoopIndex = Def.LOOP_NONE Then
+                    If simulateLoopIndex > Def.NONE And Not simulateLoopIndex = Def.LOOP_NONE Then
                         If simulateTotalCounter >= colorObjectList(colorLoopList(simulateLoopIndex)(colorLoopList(simulateLoopIndex).Count - 1)).EndTime Then
                             Dim thisRoundTime As Integer
                             Dim thisRoundCount As Integer
@@ -95,7 +95,7 @@ Partial Public Class MainForm
                 Else
                     ' A real object is playing, so the loop state is cleared and the next gap
                     ' searches again.
-                    simulateLoopIndex = -1
+                    simulateLoopIndex = Def.NONE
                 End If
 
                 If Not curSimulateObj Is Nothing Then
@@ -248,7 +248,7 @@ Partial Public Class MainForm
 
         simulateDrawAdjust = 0
         ' -1 matches no object index, which forces the next tick to rebuild the color strip.
-        simulateCurrentColorIndex = -1
+        simulateCurrentColorIndex = Def.NONE
         If fStart Then
             firstFadeColor = Color.Black
             If simulationTimer Is Nothing Then
@@ -287,7 +287,7 @@ Partial Public Class MainForm
         Dim tmpLoopIdx As Integer
         Dim tmpObj As Object
         tmpColor = firstFadeColor
-        tmpLoopIdx = -1
+        tmpLoopIdx = Def.NONE
         Dim i As Integer
 
         ' Sorting must come first, because the loop lists and i - 1 refer to positions in sorted
@@ -300,7 +300,7 @@ Partial Public Class MainForm
 
         For i = 0 To colorObjectList.Count - 1
             tmpObj = colorObjectList(i)
-            If tmpLoopIdx <> -1 Then
+            If tmpLoopIdx <> Def.NONE Then
                 ' The previous object closed a loop, so the color here is the one the loop would
                 ' be showing at this object's start. The gap is folded into the loop's first pass.
                 ' Example: a loop from 1000 to 1600 and a gap of 750 looks up the object at 1000 +
@@ -314,7 +314,7 @@ Partial Public Class MainForm
 
                 Dim tmpNearIdx As Object
                 tmpNearIdx = getFasterNearObjectIndex(tmpSrcStart)
-                If tmpNearIdx <> -1 Then
+                If tmpNearIdx <> Def.NONE Then
                     tmpColor = colorObjectList(tmpNearIdx).BaseColor
                 End If
             End If
@@ -323,7 +323,7 @@ Partial Public Class MainForm
             ' The loop is detected after object i is processed, so the lookup above applies to
             ' object i + 1. colorLoopList holds indexes into the sorted colorObjectList, and the
             ' last index of a loop is its final object.
-            tmpLoopIdx = -1
+            tmpLoopIdx = Def.NONE
             Dim j As Integer
             For j = 0 To colorLoopList.Count - 1
                 If colorLoopList(j)(colorLoopList(j).Count - 1) = i Then
@@ -367,7 +367,7 @@ Partial Public Class MainForm
         colorLoopList.Clear()
         colorObjectList.Clear()
         ' A cue selected before the receive is not in the new list.
-        selectObjectId = -1
+        selectObjectId = Def.NONE
         SimpleColorObjectPropertyControl.clearObjectProperty()
 
         updateViewObjectRectList()

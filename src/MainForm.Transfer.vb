@@ -471,7 +471,7 @@ Partial Public Class MainForm
         colorLoopList.Clear()
 
         colorObjectList.Clear()
-        selectObjectId = -1
+        selectObjectId = Def.NONE
 
         ' Resets the project to an empty, unnamed state before the title and view are refreshed.
         filePath = "無題"
@@ -545,14 +545,14 @@ Partial Public Class MainForm
         If circleTime <> circleTimeTemp Then
             ' The option dialog is shown only when an object is selected or a range exists. The
             ' range is taken as rangeObjectList(0) through its last entry.
-            If selectObjectId > -1 Or rangeObjectList.Count > 0 Then
+            If selectObjectId > Def.NONE Or rangeObjectList.Count > 0 Then
                 Dim optionWindow As New TimePatternOptionWindow()
 
                 optionWindow.StartPosition = FormStartPosition.CenterParent
                 optionWindow.ShowDialog()
                 optionMode = optionWindow.getOptionMode()
 
-                If selectObjectId > -1 Then
+                If selectObjectId > Def.NONE Then
                     objectSTime = colorObjectList(selectObjectId).StartTime
                     objectETime = colorObjectList(selectObjectId).EndTime
                 Else

@@ -306,7 +306,7 @@ Partial Public Class MainForm
 
         If Me.SimulationControlPanel.playButtonState = Def.PLAYBUTTON_STATE.PLAY Then
             ' Starting clears the selection (-1).
-            selectObjectId = -1
+            selectObjectId = Def.NONE
             setSimulateStartStatus(True)
         Else
             stopSimulateTimer(False)
@@ -326,7 +326,7 @@ Partial Public Class MainForm
         simulateMagnification = 2
 
         If Me.SimulationControlPanel.fastPlayButtonState = Def.PLAYBUTTON_STATE.PLAY Then
-            selectObjectId = -1
+            selectObjectId = Def.NONE
             setSimulateStartStatus(True)
         Else
             stopSimulateTimer(False)
